@@ -1,0 +1,7 @@
+namespace ZalveNor
+{
+    using System.Runtime.InteropServices;
+
+    [ComVisible(false)]
+    public delegate void _IVeldelinEvents_SensorConectadoEventHandler();
+}
