@@ -5,14 +5,6 @@ Imports MxStdBioSign
 <TestFixture>
 Public Class StdBioSignTests
 
-    Private Function NuevaConfig() As String
-        Dim ruta As String = Path.Combine(Path.GetTempPath(), "conf_" & Guid.NewGuid.ToString("N") & ".xml")
-        File.WriteAllText(ruta, "<?xml version=""1.0"" standalone=""yes""?>" & vbCrLf &
-            "<CONFIGURACION><IDPUNTO>7</IDPUNTO><Http1>http://127.0.0.1:1</Http1><Http2>h2</Http2><Http3>h3</Http3><Http4>h4</Http4>" &
-            "<IDCliente>3</IDCliente><SHOWDIALOGSYNC>0</SHOWDIALOGSYNC><NEWVERSION>1.0</NEWVERSION><SOLOVERIFICA>1</SOLOVERIFICA></CONFIGURACION>")
-        Return ruta
-    End Function
-
     <Test>
     Public Sub ConfXML_LeeClavesYGrabaValores()
         Dim ruta As String = NuevaConfig()
@@ -82,5 +74,18 @@ Public Class StdBioSignTests
         Assert.IsFalse(v.Valida_Rut("11111111", "2"))
         Assert.IsTrue(v.Valida_Rut("10000013", "k"))
         Assert.IsTrue(v.Valida_Rut("10000004", "0"))
+    End Sub
+End Class
+
+<TestFixture>
+Public Class OleDbJetTests
+    <Test>
+    Public Sub LeeFechaServer_GetDateDelMotor()
+        Dim archivo As String = NuevaBase()
+        Using cn As New System.Data.OleDb.OleDbConnection(CadenaJet(archivo))
+            cn.Open()
+            Dim fecha As DateTime = New MxCL_ConfXML(NuevaConfig()).Lee_FechaServer(cn)
+            Assert.That(fecha, [Is].EqualTo(DateTime.Now).Within(TimeSpan.FromMinutes(1)))
+        End Using
     End Sub
 End Class
