@@ -25,7 +25,7 @@ Public Class MxCl_Procesos
         Dim ifile As MxCl_Descarga
         If MxFx_Funciones.Limpiar_Carpeta(MxVar_Entorno.Varx_CarpetaDescarga) Then
             ifile = New MxCl_Descarga()
-            For Each HostGeneraFecha_NombreEquipo In MxVar_Entorno.Varx_HttpServers()
+            For Each HostGeneraFecha_NombreEquipo In MxVar_Entorno.Varx_HttpServers
                 HostGeneraFecha_IPAddress = MxVar_Entorno.Varx_ProtocoloWS & HostGeneraFecha_NombreEquipo & MxVar_Entorno.Varx_WSRestaurador
                 If Not IsNothing(Etique_Progreso) Then
                     Etique_Progreso.Text = "Conectandose .."
@@ -79,7 +79,7 @@ Public Class MxCl_Procesos
                     If MxFx_Funciones.Comparar_CRC32Archivo(CRC32, Archivo_Reporte) Then
                         ifile.Reponer_BaseDatosApp(Archivo_Destino, Archivo_Reporte, MxVar_Entorno.Varx_Aplicacion)
                         Dim HostGeneraFecha As String
-                        For Each HostGeneraFecha In MxVar_Entorno.Varx_HttpServers()
+                        For Each HostGeneraFecha In MxVar_Entorno.Varx_HttpServers
                             ConfirmaOk = ifile.Confirmar_Reparacion(MxVar_Entorno.Varx_IdPunto, "SERVICE_KEY_PLACEHOLDER", MxVar_Entorno.Varx_IdCliente, HostGeneraFecha_IPAddress)
                             If ConfirmaOk Then
                                 Exit For

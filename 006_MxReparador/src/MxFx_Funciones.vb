@@ -1,6 +1,6 @@
 Imports System
 Imports System.IO
-Imports ICSharpCode.SharpZipLib.Checksums
+Imports ICSharpCode.SharpZipLib.Checksum
 Imports ICSharpCode.SharpZipLib.Core
 Imports ICSharpCode.SharpZipLib.Zip
 Imports System.Data.OleDb
@@ -216,7 +216,7 @@ Public Module MxFx_Funciones
             ReDim data(streamReader.Length - 1)
             lngBytes = streamReader.Read(data, 0, data.Length)
             crc32Result.Reset()
-            crc32Result.Update(data, 0, lngBytes)
+            crc32Result.Update(New ArraySegment(Of Byte)(data, 0, lngBytes))
             crc32Obtenido = crc32Result.Value
             streamReader.Close()
             streamReader = Nothing
