@@ -7,9 +7,48 @@ namespace ZalveNor
     [ComImport, Guid("2D3055A7-0BC4-47E9-B62B-DEBED98358BA"), TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable), DefaultMember("Version")]
     public interface IVeldelin
     {
-        [DispId(4), TypeLibFunc(TypeLibFuncFlags.FNonBrowsable)]
-        [return: MarshalAs(UnmanagedType.Struct)]
-        object get_Operador();
+        [DispId(0)]
+        object Version { [return: MarshalAs(UnmanagedType.Struct)] get; [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(1)]
+        object Cliente { [return: MarshalAs(UnmanagedType.IDispatch)] get; }
+        [DispId(3)]
+        object Dedos { [return: MarshalAs(UnmanagedType.Struct)] get; }
+        [DispId(4)]
+        object Operador { [return: MarshalAs(UnmanagedType.Struct)] get; }
+        [DispId(5)]
+        object DetalleResultado { [return: MarshalAs(UnmanagedType.Struct)] get; }
+        [DispId(6)]
+        object Pais { [return: MarshalAs(UnmanagedType.Struct)] get; [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(7)]
+        object MaxIntentos { [return: MarshalAs(UnmanagedType.Struct)] get; [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(8)]
+        object SecurityLevel { [return: MarshalAs(UnmanagedType.Struct)] get; [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(9)]
+        object Score { [return: MarshalAs(UnmanagedType.Struct)] get; }
+        [DispId(10)]
+        object Aceptar { [return: MarshalAs(UnmanagedType.Struct)] get; [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(11)]
+        object MaxIdle { [return: MarshalAs(UnmanagedType.Struct)] get; [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(12)]
+        object nDedosEnrolar { [return: MarshalAs(UnmanagedType.Struct)] get; [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(14)]
+        int Width { get; [param: In] set; }
+        [DispId(15)]
+        int Height { get; [param: In] set; }
+        [DispId(16)]
+        bool MostrarFormRechazo { get; [param: In] set; }
+        [DispId(17)]
+        object idDedos { [return: MarshalAs(UnmanagedType.Struct)] get; }
+        [DispId(18)]
+        object Enrolador { [return: MarshalAs(UnmanagedType.Struct)] get; [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(19)]
+        object Clase { [return: MarshalAs(UnmanagedType.Struct)] get; [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(20)]
+        object RespTime { [return: MarshalAs(UnmanagedType.Struct)] get; }
+        [DispId(21)]
+        object nRuts { [return: MarshalAs(UnmanagedType.Struct)] get; }
+        [DispId(22)]
+        object nHuellas { [return: MarshalAs(UnmanagedType.Struct)] get; }
         [DispId(4), TypeLibFunc(TypeLibFuncFlags.FNonBrowsable)]
         void set_Operador([In, Out, MarshalAs(UnmanagedType.Struct)] ref object pVal);
         [DispId(0x64)]
