@@ -237,8 +237,8 @@ Public Class MxCl_EvnFallido
     Public Function agregar_RegFallidos(Optional ByVal Id_EvntFallido As Long = 0 _
                                         , Optional ByVal Id_Cliente As Long = 0, Optional ByVal Id_Punto As Long = 0 _
                                         , Optional ByVal Id_Sucursal As Long = 0, Optional ByVal Id_AsigTurno As Long = 0 _
-                                        , Optional ByVal Fecha_Intento = Nothing _
-                                        , Optional ByVal Fecha_Eliminacion = Nothing, Optional ByVal Id_Servidor As Long = 0) As Long
+                                        , Optional ByVal Fecha_Intento As Object = Nothing _
+                                        , Optional ByVal Fecha_Eliminacion As Object = Nothing, Optional ByVal Id_Servidor As Long = 0) As Long
         Dim Id_Retorno As Long
         Dim cmd As OleDbCommand
         Dim cmda As OleDbDataAdapter

@@ -677,7 +677,7 @@ Partial Public Class MxFr_Display
 
 #End Region
 
-    Private Sub mnuMarcacionClave_Click(sender As Object, e As EventArgs)
+    Private Sub mnuMarcacionClave_Click(sender As Object, e As EventArgs) Handles mnuMarcacionClave.Click
         Me.FlagMarcaRut = False
         Apagate()
         ' Only one keypad window is allowed. If it already exists, it is just brought to the

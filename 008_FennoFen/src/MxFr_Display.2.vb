@@ -45,6 +45,7 @@ Partial Public Class MxFr_Display
         Me.mnuSelecImpresora = New System.Windows.Forms.MenuItem()
         Me.mnuIdentidad = New System.Windows.Forms.MenuItem()
         Me.mnuRepararBD2 = New System.Windows.Forms.MenuItem()
+        Me.mnuMarcacionClave = New System.Windows.Forms.MenuItem()
         Me.mnuAcerca = New System.Windows.Forms.MenuItem()
         Me.mnuSalir = New System.Windows.Forms.MenuItem()
         Me.mnuRepararBD = New System.Windows.Forms.MenuItem()
@@ -198,7 +199,7 @@ Partial Public Class MxFr_Display
         '
         'MenuApp
         '
-        Me.MenuApp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuInicioMarca, Me.mnuMarcacionesDia, Me.mnuForzeSin, Me.mnuSelecImpresora, Me.mnuIdentidad, Me.mnuRepararBD2, Me.mnuAcerca, Me.mnuSalir})
+        Me.MenuApp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuInicioMarca, Me.mnuMarcacionesDia, Me.mnuForzeSin, Me.mnuSelecImpresora, Me.mnuIdentidad, Me.mnuRepararBD2, Me.mnuAcerca, Me.mnuSalir, Me.mnuMarcacionClave})
         '
         'mnuInicioMarca
         '
@@ -229,6 +230,7 @@ Partial Public Class MxFr_Display
         '
         Me.mnuRepararBD2.Index = 5
         Me.mnuRepararBD2.Text = "Reparar Base de Datos"
+        Me.mnuMarcacionClave.Text = "Marcación con Clave"
         '
         'mnuAcerca
         '

@@ -6,7 +6,6 @@ Imports MxStdBioSign
 Imports MxSincronizacion
 Imports System.Threading
 Imports System.Runtime.InteropServices
-Imports Interop.NSUAREU32Lib
 Imports NSAutentia.VCL
 
 Partial Public Class MxFr_Display
@@ -140,17 +139,6 @@ Partial Public Class MxFr_Display
 
     Public bMarcaActiva As Boolean = False
 
-    ''' <summary>
-    ''' Marcacion_Nula is 0, the enum's default value, matching the initial value of
-    ''' Marcacion_Automatica.
-    ''' </summary>
-    Private Enum Horarios_Marcacion As Integer
-        Entrada = 1
-        Salida = 2
-        EntradaColacion = 3
-        SalidaColacion = 4
-        Marcacion_Nula = 0
-    End Enum
 #End Region
 
     Friend WithEvents btnEntrada As System.Windows.Forms.Button
@@ -189,6 +177,7 @@ Partial Public Class MxFr_Display
     Friend WithEvents mnuIdentidad As System.Windows.Forms.MenuItem
     Friend WithEvents mnuRepararBD As System.Windows.Forms.MenuItem
     Friend WithEvents mnuRepararBD2 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuMarcacionClave As System.Windows.Forms.MenuItem
 #End Region
 
 End Class

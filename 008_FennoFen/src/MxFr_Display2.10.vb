@@ -804,7 +804,7 @@ Partial Public Class MxFr_Display2
 
     End Sub
 
-    Private Sub mnuMarcacionClave_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuMarcacionClave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuMarcacionClave.Click
         FlagMarcaRut = False
 
         Call Apagate()

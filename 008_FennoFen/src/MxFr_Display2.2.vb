@@ -33,6 +33,7 @@ Partial Public Class MxFr_Display2
         Me.mnuForzeSin = New System.Windows.Forms.MenuItem
         Me.mnuSelecImpresora = New System.Windows.Forms.MenuItem
         Me.mnuRepararBD2 = New System.Windows.Forms.MenuItem
+        Me.mnuMarcacionClave = New System.Windows.Forms.MenuItem
         Me.mnuIdentidad = New System.Windows.Forms.MenuItem
         Me.mnuAcerca = New System.Windows.Forms.MenuItem
         Me.mnuSalir = New System.Windows.Forms.MenuItem
@@ -187,7 +188,7 @@ Partial Public Class MxFr_Display2
         '
         'MenuApp
         '
-        Me.MenuApp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuInicioMarca, Me.mnuMarcacionesDia, Me.mnuRepararBD, Me.mnuForzeSin, Me.mnuSelecImpresora, Me.mnuIdentidad, Me.mnuRepararBD2, Me.mnuAcerca, Me.mnuSalir})
+        Me.MenuApp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuInicioMarca, Me.mnuMarcacionesDia, Me.mnuRepararBD, Me.mnuForzeSin, Me.mnuSelecImpresora, Me.mnuIdentidad, Me.mnuRepararBD2, Me.mnuAcerca, Me.mnuSalir, Me.mnuMarcacionClave})
         '
         'mnuInicioMarca
         '
@@ -218,6 +219,7 @@ Partial Public Class MxFr_Display2
         '
         Me.mnuRepararBD2.Index = 6
         Me.mnuRepararBD2.Text = "Reparar Base Datos"
+        Me.mnuMarcacionClave.Text = "Marcación con Clave"
         '
         'mnuIdentidad
         '
@@ -474,7 +476,7 @@ Partial Public Class MxFr_Display2
         Dim Aux_Exception As Exception
 
         '' obtengo los registros desde el servidor
-        For Each Aux_String In ConfXML.HttpColeccion()
+        For Each Aux_String In ConfXML.HttpColeccion
 
             Try
 

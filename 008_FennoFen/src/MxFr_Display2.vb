@@ -71,6 +71,7 @@ Partial Public Class MxFr_Display2
     Friend WithEvents mnuIdentidad As System.Windows.Forms.MenuItem
     Friend WithEvents mnuRepararBD As System.Windows.Forms.MenuItem
     Friend WithEvents mnuRepararBD2 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuMarcacionClave As System.Windows.Forms.MenuItem
 
     Private lapso_VerBandera As Long = 1000 '1000
     ''' <summary>

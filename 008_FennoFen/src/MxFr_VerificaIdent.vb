@@ -12,6 +12,10 @@ Public Class MxFr_VerificaIdent
     ''' handler acts only on -1.
     ''' </summary>
     Public bEstadoVentana As Integer = -1
+    ''' <summary>Values of bEstadoVentana that callers compare by name.</summary>
+    Public Enum EstadoVentana
+        Cerrado = 2
+    End Enum
 
     'wsMxBiox ************************
     Private urlWsMxBiox As String = "/webservice/wsMxBiox_20.asmx"

@@ -4,10 +4,12 @@
 ' Only what BioSign calls is here.
 Imports System.Data.OleDb
 Imports System.IO
+Imports System.Runtime.InteropServices
 Imports Mono.Data.Sqlite
 
 Namespace Global.JRO
 
+    <ComImport(), Guid("9F63D980-FF25-11D1-BB6F-00C04FAE22DA"), CoClass(GetType(JetEngineClass))>
     Public Interface JetEngine
         Sub CompactDatabase(ByVal SourceConnection As String, ByVal Destconnection As String)
     End Interface
