@@ -9,11 +9,18 @@ Public Module BaseDatos
         Return Path.GetDirectoryName(GetType(BaseDatos).Assembly.Location)
     End Function
 
-    Public Function NuevaConfig() As String
-        Dim ruta As String = Path.Combine(Path.GetTempPath(), "conf_" & Guid.NewGuid.ToString("N") & ".xml")
+    Public Const PuntoPrueba As String = "101"
+    Public Const ClavePunto As String = "<CLIENT_PASSWORD_HASH>"
+
+    ''' <summary>A terminal config (ConfXML.xml) whose HTTP1..HTTP4 point at the server replacement.</summary>
+    Public Function NuevaConfig(Optional ByVal carpeta As String = Nothing, Optional ByVal host As String = Nothing) As String
+        If carpeta Is Nothing Then carpeta = Path.Combine(Path.GetTempPath(), "conf_" & Guid.NewGuid.ToString("N"))
+        If host Is Nothing Then host = Servidor.Host
+        Directory.CreateDirectory(carpeta)
+        Dim ruta As String = Path.Combine(carpeta, "ConfXML.xml")
         File.WriteAllText(ruta, "<?xml version=""1.0"" standalone=""yes""?>" & vbCrLf &
-            "<CONFIGURACION><IDPUNTO>7</IDPUNTO><Http1>http://127.0.0.1:1</Http1><Http2>h2</Http2><Http3>h3</Http3><Http4>h4</Http4>" &
-            "<IDCliente>3</IDCliente><SHOWDIALOGSYNC>0</SHOWDIALOGSYNC><NEWVERSION>1.0</NEWVERSION><SOLOVERIFICA>1</SOLOVERIFICA></CONFIGURACION>")
+            "<CONFIGURACION><IDPUNTO>" & PuntoPrueba & "</IDPUNTO><Http1>" & host & "</Http1><Http2>" & host & "</Http2><Http3>" & host & "</Http3><Http4>" & host & "</Http4>" &
+            "<IDCliente>1</IDCliente><SHOWDIALOGSYNC>0</SHOWDIALOGSYNC><NEWVERSION>1.3.3</NEWVERSION><SOLOVERIFICA>0</SOLOVERIFICA><IMPRESORA></IMPRESORA></CONFIGURACION>")
         Return ruta
     End Function
 

@@ -22,3 +22,47 @@ Public Class SincronizacionTests
         Assert.AreEqual("C", dt.Rows(1)("MX04_NOMBRE"))
     End Sub
 End Class
+
+<TestFixture>
+Public Class ServidorTests
+    <Test>
+    Public Sub TraerFechaServidor_FechaDelServidorYClaveErrada()
+        Dim conf As String = NuevaConfig()
+        Dim fecha As Date = New MxUpdateBioSign.MxFc_Update(PuntoPrueba, ClavePunto).TraerFechaServidor(conf)
+        Assert.That(fecha, [Is].EqualTo(Now).Within(TimeSpan.FromMinutes(1)))
+        Assert.AreEqual(CDate(Nothing), New MxUpdateBioSign.MxFc_Update(PuntoPrueba, "otra").TraerFechaServidor(conf))
+    End Sub
+
+    <Test>
+    Public Sub SincronizacionFragmentada_BajaYLuegoSube()
+        Dim conf As String = NuevaConfig()
+        Dim archivo As String = NuevaBase()
+        Using cn As New OleDbConnection(CadenaJet(archivo))
+            cn.Open()
+            Dim xConf As New MxStdBioSign.MxCL_ConfXML(conf)
+            Call New MxSincronizacion.MxCl_SincronizacionFragmentada(PuntoPrueba, ClavePunto).SincronizacionBajada(cn, xConf)
+        End Using
+        Assert.AreEqual(4, Consultar(archivo, "SELECT * FROM MX01_PERSONAL").Rows.Count)
+        Assert.AreEqual(21, Consultar(archivo, "SELECT * FROM MX10_ASIGNACIONTURNO").Rows.Count)
+        Assert.AreEqual("Luis", Consultar(archivo, "SELECT MX01_NOMBRE FROM MX01_PERSONAL WHERE MX01_RUT=?", "123456785").Rows(0)(0))
+        Assert.IsFalse(IsDBNull(Consultar(archivo, "SELECT MX66_FECINIBAJADA FROM MX66_PROCESOS").Rows(0)(0)))
+
+        ' A mark made here goes up: a server id is reserved for it and the row is stored there.
+        Ejecutar(archivo, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX01_ID, MX13_FH1, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, ?, 101, ?)", Now, Now)
+        Using cn As New OleDbConnection(CadenaJet(archivo))
+            cn.Open()
+            Call New MxSincronizacion.MxCL_Sincronizacion(PuntoPrueba, ClavePunto).SincronizacionSubida(cn, New MxStdBioSign.MxCL_ConfXML(conf), "")
+        End Using
+        Dim idServidor As Object = Consultar(archivo, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO").Rows(0)(0)
+        Assert.IsFalse(IsDBNull(idServidor))
+        Assert.AreEqual(1L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM MX13_REG_EVENTO WHERE MX13_ID=" & idServidor & " AND MX01_ID=1")))
+
+        ' MxCl_SinEventos brings that person's server events into another terminal's database.
+        Dim otra As String = NuevaBase()
+        Using cn As New OleDbConnection(CadenaJet(otra))
+            cn.Open()
+            Call New MxSincronizacion.MxCl_SinEventos(cn).Sincroniza_EventosServidor(1, 10, 1, CLng(PuntoPrueba), ClavePunto, conf)
+        End Using
+        Assert.AreEqual(idServidor, Consultar(otra, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0))
+    End Sub
+End Class

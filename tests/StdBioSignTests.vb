@@ -7,13 +7,13 @@ Public Class StdBioSignTests
 
     <Test>
     Public Sub ConfXML_LeeClavesYGrabaValores()
-        Dim ruta As String = NuevaConfig()
+        Dim ruta As String = NuevaConfig(host:="h")
         Dim conf As New MxCL_ConfXML(ruta)
-        Assert.AreEqual(7, conf.IDPunto)
-        Assert.AreEqual(3, conf.IDCliente)
-        Assert.AreEqual(1, conf.SoloVerifica)
+        Assert.AreEqual(101, conf.IDPunto)
+        Assert.AreEqual(1, conf.IDCliente)
+        Assert.AreEqual(0, conf.SoloVerifica)
         Assert.AreEqual(4, conf.HttpColeccion.Count)
-        Assert.AreEqual("h3", conf.HttpColeccion(3))
+        Assert.AreEqual("h", conf.HttpColeccion(3))
 
         conf.GrabaValoresXML(ruta, "NEWVERSION", "2.5")
         Assert.AreEqual("2.5", conf.ExtraerValoresXML(ruta, "NEWVERSION"))
