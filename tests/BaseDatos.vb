@@ -19,8 +19,8 @@ Public Module BaseDatos
         Directory.CreateDirectory(carpeta)
         Dim ruta As String = Path.Combine(carpeta, "ConfXML.xml")
         File.WriteAllText(ruta, "<?xml version=""1.0"" standalone=""yes""?>" & vbCrLf &
-            "<CONFIGURACION><IDPUNTO>" & PuntoPrueba & "</IDPUNTO><Http1>" & host & "</Http1><Http2>" & host & "</Http2><Http3>" & host & "</Http3><Http4>" & host & "</Http4>" &
-            "<IDCliente>1</IDCliente><SHOWDIALOGSYNC>0</SHOWDIALOGSYNC><NEWVERSION>1.3.3</NEWVERSION><SOLOVERIFICA>0</SOLOVERIFICA><IMPRESORA></IMPRESORA></CONFIGURACION>")
+            "<CONFIGURACION><IDPUNTO>" & PuntoPrueba & "</IDPUNTO><HTTP1>" & host & "</HTTP1><HTTP2>" & host & "</HTTP2><HTTP3>" & host & "</HTTP3><HTTP4>" & host & "</HTTP4>" &
+            "<IDCLIENTE>1</IDCLIENTE><SHOWDIALOGSYNC>0</SHOWDIALOGSYNC><NEWVERSION>1.3.3</NEWVERSION><SOLOVERIFICA>0</SOLOVERIFICA><IMPRESORA></IMPRESORA></CONFIGURACION>")
         Return ruta
     End Function
 

@@ -52,7 +52,7 @@ Public Class MxCl_Procesos
                 Dim HostGeneraFecha As String
                 Archivo = MxVar_Entorno.Varx_CarpetaDescarga & MxVar_Entorno.Varx_Separador & "MxBiox_Cliente.zip"
                 For Each HostGeneraFecha In MxVar_Entorno.Varx_HttpServers
-                    Dim Dir_Raiz As String() = {MxVar_Entorno.Varx_ProtocoloWS, HostGeneraFecha, "\DescargasClientesAU\", MxVar_Entorno.Varx_IdPunto.ToString(), "\MxBiox_Cliente.zip"}
+                    Dim Dir_Raiz As String() = {MxVar_Entorno.Varx_ProtocoloWS, HostGeneraFecha, "/DescargasClientesAU/", MxVar_Entorno.Varx_IdPunto.ToString(), "/MxBiox_Cliente.zip"}
                     Dir_RepConnect = String.Concat(Dir_Raiz)
                     If Not IsNothing(Clase_Log) Then
                         Clase_Log.EscribirLog("Aplicacion Reparador Base: Url Descarga " & Dir_RepConnect, 1)
@@ -80,7 +80,7 @@ Public Class MxCl_Procesos
                         ifile.Reponer_BaseDatosApp(Archivo_Destino, Archivo_Reporte, MxVar_Entorno.Varx_Aplicacion)
                         Dim HostGeneraFecha As String
                         For Each HostGeneraFecha In MxVar_Entorno.Varx_HttpServers
-                            ConfirmaOk = ifile.Confirmar_Reparacion(MxVar_Entorno.Varx_IdPunto, "SERVICE_KEY_PLACEHOLDER", MxVar_Entorno.Varx_IdCliente, HostGeneraFecha_IPAddress)
+                            ConfirmaOk = ifile.Confirmar_Reparacion(MxVar_Entorno.Varx_IdPunto, "SERVICE_KEY_PLACEHOLDER", MxVar_Entorno.Varx_IdCliente, MxVar_Entorno.Varx_ProtocoloWS & HostGeneraFecha & MxVar_Entorno.Varx_WSRestaurador)
                             If ConfirmaOk Then
                                 Exit For
                             End If

@@ -6,7 +6,7 @@ Public Module MxVar_Entorno
 #End Region
 
     Public DirWork As String = Application.StartupPath
-    Public FileConf As String = Application.StartupPath & "\config\ConfXML.xml"
+    Public FileConf As String = Application.StartupPath & "\Config\ConfXML.xml"
     Public FileBD As String = DirWork + "\BD\MxBiox_Cliente.mdb"
     Public PassBD As String = "CHANGE_ME_DB_PASSWORD"
     Public DirLog As String = DirWork & "\Log"

@@ -48,6 +48,9 @@ Public Class MxFr_ValidaStatusInicial
         Id_Punto = NumPunto
         TMR_Icono = New Timers.Timer
         TMR_Validador2 = New Timers.Timer
+        ' Mono's forms are not safe from pool threads: the timers tick on this form's thread.
+        TMR_Icono.SynchronizingObject = Me
+        TMR_Validador2.SynchronizingObject = Me
 
 
         TMR_Icono.Interval = Lapso_Icono

@@ -34,7 +34,7 @@ Imports FennoFen.Mx_Cl_SendMail
 Module Mx_Def_Generales
 
     Public DirWork As String = Application.StartupPath
-    Public FileConf As String = Application.StartupPath + "\config\ConfXML.xml"
+    Public FileConf As String = Application.StartupPath + "\Config\ConfXML.xml"
     Public FileBD As String = DirWork + "\BD\MxBiox_Cliente.mdb"
     Public FileConfBck As String = Application.StartupPath + "\CfgBck.mx"
     Public FileConfBck2 As String = Application.StartupPath + "\BD\campfix.mx"
@@ -581,6 +581,8 @@ Module Mx_Def_Generales
                     ' That error is logged and the loop moves on to the next process.
                     XMLConf.EscribirLog(DirLog, "Process FileName : " & p.MainModule.FileName, 1)
                     RutaApp = p.MainModule.FileName
+                    ' Under Mono the main module is the runtime, not the program: then its own file.
+                    If Not RutaApp.ToUpper.EndsWith(Nombre_Aplicacion.ToUpper & ".EXE") Then RutaApp = Path.Combine(DirWork, Nombre_Aplicacion & ".exe")
                     Exit For
                 End If
             Catch ex As Exception

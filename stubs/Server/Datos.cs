@@ -26,7 +26,7 @@ public static class Datos
 
     public static SqliteConnection Abrir(string archivo = null)
     {
-        var cn = new SqliteConnection("Data Source=" + (archivo ?? Archivo) + ";Default Timeout=60");
+        var cn = new SqliteConnection("Data Source=" + (archivo ?? Archivo) + ";Default Timeout=60;Pooling=False");
         cn.Open();
         return cn;
     }

@@ -501,11 +501,11 @@ public class Restaurador : IRestaurador
         {
             Datos.EjecutarScript(cn, File.ReadAllText(EsquemaCliente));
             using (var cm = new SqliteCommand("ATTACH DATABASE @s AS srv", cn)) { cm.Parameters.AddWithValue("@s", Datos.Archivo); cm.ExecuteNonQuery(); }
+            var tablas = TablasCliente(cn).ToDictionary(t => t, t => string.Join(", ", Datos.Columnas(cn, t).Select(c => "[" + c + "]")));
             using (var tr = cn.BeginTransaction())
             {
-                foreach (var tabla in TablasCliente(cn))
+                foreach (var (tabla, cols) in tablas)
                 {
-                    var cols = string.Join(", ", Datos.Columnas(cn, tabla).Select(c => "[" + c + "]"));
                     using var cm = new SqliteCommand("INSERT INTO main.[" + tabla + "] (" + cols + ") SELECT " + cols + " FROM srv.[" + tabla + "] WHERE MX00_IDCLIENTE=@c", cn, tr);
                     cm.Parameters.AddWithValue("@c", Id_Cliente);
                     cm.ExecuteNonQuery();
