@@ -42,6 +42,9 @@ Public Class MxCl_Procesos
         Me.TimerProceso = New System.Timers.Timer(SegundosparaSincronizar() * 1000)
         Me.frmActualizador.Show()
         Me.frmActualizador.Hide()
+        ' Mono's forms are not safe from pool threads: the timers tick on the notice's thread.
+        Me.TimerProceso.SynchronizingObject = Me.frmActualizador
+        Me.TimerApagadoActualizador.SynchronizingObject = Me.frmActualizador
     End Sub
 
     '-------------------------------------------------------------------------

@@ -13,6 +13,8 @@ Public Class MxFr_AcercaDe
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' Mono's forms are not safe from pool threads: the clock ticks on this form's thread.
+        TimerHora.SynchronizingObject = Me
 
     End Sub
 

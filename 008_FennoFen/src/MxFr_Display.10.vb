@@ -516,7 +516,7 @@ Partial Public Class MxFr_Display
     Private Function Activa_Ver_Flag()
         ' The timer is created once and reused on later calls, with its interval reloaded each
         ' time.
-        If IsNothing(TmrVerificaBandera) Then TmrVerificaBandera = New Timers.Timer()
+        If IsNothing(TmrVerificaBandera) Then TmrVerificaBandera = New Timers.Timer() With {.SynchronizingObject = Me}
         TmrVerificaBandera.Enabled = True
         TmrVerificaBandera.Interval = lapso_VerBandera
         TmrVerificaBandera.Start()
@@ -615,7 +615,7 @@ Partial Public Class MxFr_Display
 
     Private Sub control_ActivacionDisplay(Optional ByVal Es_Automatica As Boolean = False)
         If IsNothing(timer_Activacion) Then
-            timer_Activacion = New Timers.Timer(1000)
+            timer_Activacion = New Timers.Timer(1000) With {.SynchronizingObject = Me}
         End If
 
         'Actualiza el tiempo que estubo inactivo el display.
@@ -699,7 +699,7 @@ Partial Public Class MxFr_Display
                 TimerControlClave.Enabled = True
                 TimerControlClave.Start()
                 If IsNothing(timer_Activacion) Then
-                    timer_Activacion = New Timers.Timer(1000)
+                    timer_Activacion = New Timers.Timer(1000) With {.SynchronizingObject = Me}
                 End If
 
                 'Cargar Form con datos del bloque de inicio.

@@ -36,6 +36,10 @@ Partial Public Class MxFr_Display
         MyBase.New()
 
         InitializeComponent()
+        ' Mono's forms are not safe from pool threads: the timers tick on this form's thread.
+        For Each Reloj As Timers.Timer In {TmrVerificaBandera, TimerHora, TimerAccion, TimerControlClave}
+            Reloj.SynchronizingObject = Me
+        Next
     End Sub
 
     ''' <summary>

@@ -593,7 +593,7 @@ Partial Public Class MxFr_Display2
         ' The timer is created once and reused; each call only restarts it with the current
         ' interval.
         If IsNothing(TmrVerificaBandera) Then
-            TmrVerificaBandera = New Timers.Timer
+            TmrVerificaBandera = New Timers.Timer With {.SynchronizingObject = Me}
         End If
         TmrVerificaBandera.Enabled = True
         TmrVerificaBandera.Interval = lapso_VerBandera
@@ -692,7 +692,7 @@ Partial Public Class MxFr_Display2
 
     Private Sub control_ActivacionDisplay(Optional ByVal Es_Automatica As Boolean = False)
         If IsNothing(timer_Activacion) Then
-            timer_Activacion = New System.Timers.Timer(1000)
+            timer_Activacion = New System.Timers.Timer(1000) With {.SynchronizingObject = Me}
         End If
 
 
@@ -830,7 +830,7 @@ Partial Public Class MxFr_Display2
                 TimerControlClave.Enabled = True
                 TimerControlClave.Start()
                 If IsNothing(timer_Activacion) Then
-                    timer_Activacion = New System.Timers.Timer(1000)
+                    timer_Activacion = New System.Timers.Timer(1000) With {.SynchronizingObject = Me}
                 End If
                 ' The same connection is passed to Bloque_Inicial, so it is disposed only after
                 ' this call returns.

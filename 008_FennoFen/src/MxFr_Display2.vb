@@ -182,6 +182,10 @@ Partial Public Class MxFr_Display2
         ' before it runs.
         MyBase.New()
         InitializeComponent()
+        ' Mono's forms are not safe from pool threads: the timers tick on this form's thread.
+        For Each Reloj As Timers.Timer In {TmrVerificaBandera, TimerHora, TimerAccion, TimerControlClave}
+            Reloj.SynchronizingObject = Me
+        Next
     End Sub
 
     'Form overrides dispose to clean up the component list.

@@ -40,6 +40,9 @@ Public Class MxFr_ValidarStatus
         Me.Visible = False
         tmrValidador = New Timers.Timer
         tmrGrafico = New Timers.Timer
+        ' Mono's forms are not safe from pool threads: the timers tick on this form's thread.
+        tmrValidador.SynchronizingObject = Me
+        tmrGrafico.SynchronizingObject = Me
 
         tmrGrafico.Interval = 250
         tmrGrafico.Start()
