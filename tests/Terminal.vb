@@ -66,3 +66,38 @@ Public Class Terminal
         Next
     End Sub
 End Class
+
+''' <summary>What a user does on the screen: xdotool on the test's X display.</summary>
+Public Module Pantalla
+    Public Function Xdotool(ByVal argumentos As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo("xdotool", argumentos) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim salida As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return salida.Trim()
+    End Function
+
+    ''' <summary>The id of the first window with that title, waiting for it to appear.</summary>
+    Public Function Ventana(ByVal titulo As String, Optional ByVal segundos As Integer = 60) As String
+        Dim limite As Date = Now.AddSeconds(segundos)
+        While Now < limite
+            Dim id As String = Xdotool("search --name """ & titulo & """").Split(CChar(vbLf))(0)
+            If id <> "" Then Return id
+            Threading.Thread.Sleep(500)
+        End While
+        Throw New Exception("No window " & titulo)
+    End Function
+
+    ''' <summary>Clicks at a point of a window, then types the text and presses the keys.</summary>
+    Public Sub Escribir(ByVal ventana As String, ByVal x As Integer, ByVal y As Integer, ByVal texto As String, ParamArray teclas() As String)
+        Xdotool("mousemove --window " & ventana & " " & x & " " & y)
+        Threading.Thread.Sleep(300)
+        Xdotool("click 1")
+        Threading.Thread.Sleep(300)
+        Xdotool("key End BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace")
+        If texto <> "" Then Xdotool("type --delay 50 """ & texto & """")
+        For Each t As String In teclas
+            Xdotool("key " & t)
+        Next
+        Threading.Thread.Sleep(500)
+    End Sub
+End Module

@@ -240,7 +240,7 @@ Public Module MxFx_Funciones
         proc = New Process()
         psi = New ProcessStartInfo()
         With psi
-            .FileName = Nombre_AplicacionConExtension
+            .FileName = Path.Combine(Carpeta_Aplicacion, Nombre_AplicacionConExtension)
             .WorkingDirectory = Carpeta_Aplicacion
             .UseShellExecute = False
 

@@ -546,7 +546,7 @@ Module Mx_Def_Generales
                 ProcesoInfo = New ProcessStartInfo
                 ProcesoInfo.WorkingDirectory = DirectorioAppValidar
                 ProcesoInfo.UseShellExecute = False
-                ProcesoInfo.FileName = Nombre_AplicacionEjecutar & ".exe"
+                ProcesoInfo.FileName = Path.Combine(DirectorioAppValidar, Nombre_AplicacionEjecutar & ".exe")
                 If TipoEjec <> "" Then ProcesoInfo.Arguments = TipoEjec
                 '-SUPERVISION 
 
