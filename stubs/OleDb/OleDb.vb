@@ -896,6 +896,8 @@ Namespace System.Data.OleDb
                                            Return "@p" & (n - 1)
                                        End Function)
             s = Regex.Replace(s, "@@identity", "last_insert_rowid()", RegexOptions.IgnoreCase)
+            ' ISNULL is an operator in SQLite, so Jet's IsNull() goes by another name.
+            s = Regex.Replace(s, "\bIsNull\s*\(", "JET_ISNULL(", RegexOptions.IgnoreCase)
             ' + next to a text literal joins text, as Jet does.
             s = Regex.Replace(s, "\+(?=\s*\x01)", "||")
             s = Regex.Replace(s, "(?<=\x02\s*)\+", "||")
@@ -945,7 +947,7 @@ Namespace System.Data.OleDb
     End Class
 
     ''' <summary>Jet's IsNull(x) (True when x is Null) and SQL Server's ISNULL(x, y).</summary>
-    <SqliteFunction(Name:="ISNULL", Arguments:=-1, FuncType:=FunctionType.Scalar)>
+    <SqliteFunction(Name:="JET_ISNULL", Arguments:=-1, FuncType:=FunctionType.Scalar)>
     Friend NotInheritable Class FuncionIsNull
         Inherits SqliteFunction
         Public Overrides Function Invoke(ByVal args() As Object) As Object

@@ -46,11 +46,11 @@ INSERT INTO MX18_CONFIGURACION (MX18_ID, MX00_IDCLIENTE, MX18_P1, MX18_P2, MX18_
 INSERT INTO MX04_TURNO (MX04_ID, MX00_IDCLIENTE, MX04_NOMBRE, MX04_DESCRIPCION, FECHAACTUALIZACION)
   VALUES (1, 1, 'DIURNO', 'Turno de 08:00 a 17:00', datetime('now', 'localtime'));
 INSERT INTO MX01_PERSONAL (MX01_ID, MX00_IDCLIENTE, MX01_CODEMPLEADO, MX01_RUT, MX01_NOMBRE, MX01_APEPAT, MX01_APEMAT, MX06_ID, MX07_ID, MX09_ID, MX19_ID,
-  MX01_PASSWORD, MX01_BLOQUEO, MX01_MARCACIONCLAVE, MX01_PRESENCIA, MX01_SOLOSUCURSAL, FECHAACTUALIZACION) VALUES
-  (1, 1, 'E1', '111111111', 'Ana', 'Perez', 'Soto', 1, 10, 1, 1, NULL, 0, 0, 0, 0, datetime('now', 'localtime')),
-  (2, 1, 'E2', '123456785', 'Luis', 'Rojas', 'Mena', 1, 10, 1, 1, '81DC9BDB52D04DC20036DBD8313ED055', 0, 1, 0, 0, datetime('now', 'localtime')),
-  (3, 1, 'E3', '10000013K', 'Marta', 'Diaz', 'Vera', 1, 10, 1, 1, NULL, 0, 0, 1, 0, datetime('now', 'localtime')),
-  (4, 1, 'E4', '100000040', 'Pedro', 'Soto', 'Lira', 1, 10, 1, 1, NULL, 1, 0, 0, 0, datetime('now', 'localtime'));
+  MX11_ID, MX20_ID, MX01_SEXO, MX01_PASSWORD, MX01_BLOQUEO, MX01_MARCACIONCLAVE, MX01_PRESENCIA, MX01_SOLOSUCURSAL, FECHAACTUALIZACION) VALUES
+  (1, 1, 'E1', '111111111', 'Ana', 'Perez', 'Soto', 1, 10, 1, 1, 1, 1, 0, NULL, 0, 0, 0, 0, datetime('now', 'localtime')),
+  (2, 1, 'E2', '123456785', 'Luis', 'Rojas', 'Mena', 1, 10, 1, 1, 1, 1, 1, '81DC9BDB52D04DC20036DBD8313ED055', 0, 1, 0, 0, datetime('now', 'localtime')),
+  (3, 1, 'E3', '10000013K', 'Marta', 'Diaz', 'Vera', 1, 10, 1, 1, 1, 1, 0, NULL, 0, 0, 1, 0, datetime('now', 'localtime')),
+  (4, 1, 'E4', '100000040', 'Pedro', 'Soto', 'Lira', 1, 10, 1, 1, 1, 1, 1, NULL, 1, 0, 0, 0, datetime('now', 'localtime'));
 -- This week's assignments, Monday to Sunday, shift 1 (08:00, 13:00, 14:00, 17:00), for Ana, Luis and Marta.
 INSERT INTO MX10_ASIGNACIONTURNO (MX10_ID, MX00_IDCLIENTE, MX01_ID, MX04_ID, MX10_FECHA, MX10_DIADELASEMANA,
   MX10_FH1, MX10_FH2, MX10_FH3, MX10_FH4, FECHAACTUALIZACION)
