@@ -148,21 +148,19 @@ Partial Public Class MxFr_Display
 
                                 Obj_RegEvento.Fecha_Server = FechasHoras
                                 Obj_RegEvento.FechaHoraServer = FechaHoraServer
-                                Obj_RegEvento.agregar_RegEventos(0, 0, 0, 0, 0, 0, 0,
+                                Obj_RegEvento.agregar_RegEventos(Id_RegistroEvento, 0, objAsigna.MX04_ID, 0, 0, objAsigna.mx10_ID, 0,
                                     FechasHoras,
                                     Nothing, Nothing, Nothing,
                                     FechasHoras,
                                     Nothing, Nothing, Nothing,
-                                    Nothing, Nothing, Nothing, Nothing,
-                                    0, 0, 0, 0, -1, "", -1, "")
+                                    mx10_FH1, mx10_FH2, mx10_FH3, mx10_FH4,
+                                    0, 0, 0, 0, -1, "", -1, "", ObjConfXML.IDPunto)
 
 
                                 Id_PersonaMarca = IdPersona
 
                                 Control_Activacion = False
 
-                                ' The id queued here is the stored Id_RegistroEvento, since this
-                                ' path does not read a new one after the insert.
                                 objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
 
                                 Call Retorna_MSG("E")
@@ -466,10 +464,9 @@ Partial Public Class MxFr_Display
             End Select
 
 
-            ' Id_RegistroEvento is taken from Identity on the still-open connection, before
-            ' Conn.Close and before the id is queued. The lunch and exit marks later pass this id,
-            ' so they update the same record.
-            Id_RegistroEvento = Identity(Conn, ObjTr)
+            ' After an insert (AC) Id_RegistroEvento is taken from Identity on the still-open
+            ' connection; the lunch and exit marks later pass this id, so they update the same record.
+            If ProcesoActivo = "AC" Then Id_RegistroEvento = Identity(Conn, ObjTr)
             objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
             Obj_RegEvento = Nothing
             Conn.Close()

@@ -347,14 +347,13 @@ Partial Public Class MxFr_Display
 
         ' A TA of 0 is the no-shift case, as the label text below shows.
         If TA = 0 Then
-            ' With RegAsig set to "NO" in any letter case, the mark is stored through objEvento,
-            ' queued and answered with "D2". No receipt is printed on this path.
+            ' With RegAsig set to "NO" in any letter case, the mark is stored through objEvento
+            ' (MX21 rows go up with the periodic sync) and answered with "D2". No receipt is printed on this path.
             If UCase(RegAsig) = "NO" Then
                 objEvento.Fecha_Server = FechaHoraReal()
                 objEvento.FechaHoraServer = FechaHoraServer
                 objEvento.agregar_Registro(0, ObjEmpleado.IdPersonal, ObjEmpleado.idEmpresa, ObjEmpleado.idSucursal, objLeerConfXML.IDCliente, CStr(FechaHora), ObjConfXML.IDPunto, "", 0)
                 Id_RegistroEvento = Identity(cnbase, Nothing)
-                objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
                 Id_RegistroEvento = 0
                 Retorna_MSG("D2")
                 Fin_Marcacion()

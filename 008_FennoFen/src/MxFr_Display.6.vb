@@ -30,10 +30,9 @@ Partial Public Class MxFr_Display
                 Me.objEvento.FechaHoraServer = FechaHoraServer
 
                 Me.objEvento.agregar_Registro(CLng(0), CLng(ObjEmpleado.IdPersonal), CLng(ObjEmpleado.idEmpresa), CLng(ObjEmpleado.idSucursal), XMLMx.IDCliente, CStr(FechaHora), ObjConfXML.IDPunto, "", CLng(0))
-                ' Identity is read right after the insert, and that value is what gets queued for
-                ' sync. Another insert on cnbase in between would make it queue the wrong row.
+                ' Identity is read right after the insert. The MX21 row goes up with the periodic
+                ' sync: the upload queue takes MX13 ids only.
                 Me.Id_RegistroEvento = CLng(Mx_Def_Generales.Identity(cnbase, Nothing))
-                Mx_Def_Generales.objSinUnico.Agregar_RegaCola((Id_RegistroEvento))
 
                 Me.Retorna_MSG("D2")
                 Me.Fin_Marcacion()

@@ -253,7 +253,7 @@ Partial Public Class MxFr_Display
                                                                    Nothing, Nothing, Nothing,
                                                                    Nothing, 0, 0, 0, 0, 0,
                                                                    "", -1, "",
-                                                                   0, Nothing, 0, lvconf.IDPunto)
+                                                                   lvconf.IDPunto, Nothing, 0)
                         boCompleto = True
                         objconf.EscribirLog(DirLog, "-", 1)
                         objconf.EscribirLog(DirLog, "ID Persona : " & objEmpleado.IdPersonal, 1)

@@ -105,10 +105,7 @@ Partial Public Class MxFr_Display2
                                 lblHora.Text = CStr(FechasHoras)
                                 ObjRegEvtos.Fecha_Server = FechasHoras
                                 ObjRegEvtos.FechaHoraServer = FechaHoraServer
-                                ' All ids and the point are passed as 0 here. Agregar_RegaCola
-                                ' then queues whatever Id_RegistroEvento already holds, because
-                                ' nothing in this branch assigns it.
-                                ObjRegEvtos.agregar_RegEventos(0, 0, 0, 0, 0, 0, 0, FechasHoras, , , , FechasHoras, , , , , , , , 0, 0, 0, 0, -1, "", -1, "", 0)
+                                ObjRegEvtos.agregar_RegEventos(Id_RegistroEvento, 0, objAsigna.MX04_ID, 0, 0, objAsigna.mx10_ID, 0, FechasHoras, , , , FechasHoras, , , , FH1, FH2, FH3, FH4, 0, 0, 0, 0, -1, "", -1, "", ObjConfXML.IDPunto)
                                 Id_PersonaMarca = CLng(IdPersona) 'BKP PERMITE CONTROLAR LA IMPRESION SI LA PERSONA MARCA SU ENTRADA'
                                 Control_Activacion = False
                                 objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
@@ -304,18 +301,17 @@ Partial Public Class MxFr_Display2
                     ObjXml.EscribirLog(DirLog, "ID Persona : " & CStr(objPersonal.IdPersonal), 1)
                     ObjXml.EscribirLog(DirLog, "Marcacion de Entrada : " & FechasHoras.ToString, 1)
                 Case "AI"
-                    ' Passes Id_RegistroEvento with all other ids as 0. The row id is then
-                    ' replaced by Identity below.
+                    ' Passes Id_RegistroEvento with all other ids as 0.
                     ObjRegEvtos.agregar_RegEventos(Id_RegistroEvento, 0, 0, 0, 0, 0, 0, FechasHoras, , , , FechasHoras, , , , , , , , 0, 0, 0, 0, -1, "", -1, "", 0)
                     Id_PersonaMarca = CLng(IdPersona) 'BKP PERMITE CONTROLAR LA IMPRESION SI LA PERSONA MARCA SU ENTRADA'
                     ObjXml.EscribirLog(DirLog, "-", 1)
                     ObjXml.EscribirLog(DirLog, "ID Persona : " & CStr(objPersonal.IdPersonal), 1)
                     ObjXml.EscribirLog(DirLog, "Marcacion de Entrada : " & FechasHoras.ToString, 1)
             End Select
-            ' Identity is read on the same open connection right after the insert, before Close.
+            ' After an insert (AC) Identity is read on the same open connection, before Close.
             ' The value becomes the row that later lunch and exit markings update, since they pass
             ' Id_RegistroEvento as the first argument instead of 0.
-            Id_RegistroEvento = CLng(Identity(VarConectionRegEvnt, Nothing))
+            If ProcesoActivo = "AC" Then Id_RegistroEvento = CLng(Identity(VarConectionRegEvnt, Nothing))
             objSinUnico.Agregar_RegaCola(Id_RegistroEvento) 'BKP' 
             ObjRegEvtos = Nothing
             ' The connection is closed on both the success and the catch path. The steps after the

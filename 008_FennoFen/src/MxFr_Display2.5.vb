@@ -589,12 +589,10 @@ Partial Public Class MxFr_Display2
                                            ObjConfArchivo.IDCliente, _
                                            FechaHora, _
                                            ObjConfXML.IDPunto, "", 0)
-                ' The id is read right after the insert on the same connection, and that id is
-                ' what gets queued. Keep no other statement on cnbase between the insert and this
-                ' read.
+                ' The id is read right after the insert on the same connection. The MX21 row goes
+                ' up with the periodic sync: the upload queue takes MX13 ids only.
                 Id_RegistroEvento = Identity(cnbase, Nothing)
-                objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
-                ' The id is reset after queueing so it cannot carry over into the next clock-in.
+                ' The id is reset so it cannot carry over into the next clock-in.
                 Id_RegistroEvento = 0
                 Call Retorna_MSG("D2") 'Indica que no esta asignado el Punto
 

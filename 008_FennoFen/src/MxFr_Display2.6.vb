@@ -35,11 +35,10 @@ Partial Public Class MxFr_Display2
                 objEvento.FechaHoraServer = FechaHoraServer
 
                 objEvento.agregar_Registro(0, ObjEmpleado.IdPersonal, ObjEmpleado.idEmpresa, ObjEmpleado.idSucursal, objConfX.IDCliente, FechaHora, ObjConfXML.IDPunto, "", 0)
-                ' The id is read from cnbase right after the insert, and that is the id queued for
-                ' sync, so these two steps must stay in this order.
+                ' The id is read from cnbase right after the insert. The MX21 row goes up with the
+                ' periodic sync: the upload queue takes MX13 ids only.
                 Id_RegistroEvento = Identity(cnbase)
 
-                objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
                 Retorna_MSG("D2")
                 Fin_Marcacion()
                 Salvavidas = True

@@ -216,7 +216,7 @@ Partial Public Class MxFr_Display2
                                 oConfXML.EscribirLog(DirLog, "ID Persona : " & objEmpleado.IdPersonal, 1)
                                 oConfXML.EscribirLog(DirLog, "AI de Marcacion de Salida : " & FechadeMarca.ToString, 1)
                             Else
-                                objRegistro.agregar_RegEventos(Id_RegistroEvento, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, FechadeMarca, Nothing, Nothing, Nothing, FechadeMarca, Nothing, Nothing, Nothing, Nothing, 0, 0, 0, 0, 0, "", -1, "", 0, Nothing, 0, oConfDisplay.IDPunto)
+                                objRegistro.agregar_RegEventos(Id_RegistroEvento, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, FechadeMarca, Nothing, Nothing, Nothing, FechadeMarca, Nothing, Nothing, Nothing, Nothing, 0, 0, 0, 0, 0, "", -1, "", oConfDisplay.IDPunto, Nothing, 0)
 
                                 encontroMarca = True
                                 oConfXML.EscribirLog(DirLog, "-", 1)

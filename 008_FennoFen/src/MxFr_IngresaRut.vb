@@ -152,6 +152,7 @@ Public Class MxFr_IngresaRut
                     StrRut += "K"
 
                     If valida_Rut(StrRut, conexionSQL) Then
+                        txtrut.Text = StrRut
                         bExito = Proceso_IngresoMarcacion(conexionSQL)
                     Else
                         lblMsgerror.Visible = True
