@@ -101,3 +101,56 @@ Public Module Pantalla
         Threading.Thread.Sleep(500)
     End Sub
 End Module
+
+''' <summary>The terminal's jobs as a user does them: its tray icon, the RUT window, the display.</summary>
+Public Module Usuario
+    ''' <summary>The terminal's visible tray icon (the only 24x24 window in the tray at the bottom).</summary>
+    Public Function IconoBandeja() As String
+        For Each id As String In Xdotool("search --onlyvisible --name """"").Split(CChar(vbLf))
+            Dim g As String = Xdotool("getwindowgeometry " & id)
+            If g.Contains("Geometry: 24x24") AndAlso CInt(g.Split(","c)(1).Split(" "c)(0)) > 900 Then Return id
+        Next
+        Throw New Exception("No tray icon")
+    End Function
+
+    ''' <summary>Left click on the tray icon, RUT (and key when asked) typed in the RUT window.</summary>
+    Public Sub Marcar(ByVal t As Terminal, ByVal rut As String, Optional ByVal clave As String = Nothing)
+        Xdotool("mousemove --window " & IconoBandeja() & " 12 12 click 1")
+        Dim v As String = Ventana("Validacion de Rut")
+        Escribir(v, 120, 66, rut, "Return")
+        If clave IsNot Nothing Then
+            Threading.Thread.Sleep(1500)
+            Escribir(v, 120, 101, clave, "Return")
+        End If
+    End Sub
+
+    ''' <summary>The display's message after the log's current end.</summary>
+    Public Function Mensaje(ByVal t As Terminal, ByVal desde As Integer, Optional ByVal segundos As Integer = 30) As String
+        Dim limite As Date = Now.AddSeconds(segundos)
+        While Now < limite
+            Dim nuevo As String = t.Log.Substring(Math.Min(desde, t.Log.Length))
+            For Each linea As String In nuevo.Split(CChar(vbLf))
+                If linea.Contains("Mensaje Display : ") AndAlso Not linea.Contains("Espere un momento") AndAlso Not linea.Contains("Reintente") Then
+                    Return linea.Substring(linea.IndexOf("Mensaje Display : ") + 18).Trim()
+                End If
+            Next
+            Threading.Thread.Sleep(500)
+        End While
+        Return ""
+    End Function
+
+    ''' <summary>Gives a person today's shift at minutes from now (entry, lunch out, lunch in, exit),
+    ''' with no events of theirs here or on the server.</summary>
+    Public Sub Turno(ByVal t As Terminal, ByVal persona As Integer, ByVal ParamArray minutos() As Integer)
+        Ejecutar(t.Base, "DELETE FROM MX13_REG_EVENTO WHERE MX01_ID=?", persona)
+        Ejecutar(t.Base, "DELETE FROM MX12_EVNT_FALLIDO")
+        Ejecutar(t.Base, "DELETE FROM MX21_EVNT_NOASIGN")
+        Servidor.EjecutarEnServidor("DELETE FROM MX13_REG_EVENTO WHERE MX01_ID=@p0", persona)
+        Ejecutar(t.Base, "UPDATE MX10_ASIGNACIONTURNO SET FECHAELIMINACION=? WHERE MX01_ID=?", Now, persona)
+        Ejecutar(t.Base, "DELETE FROM MX10_ASIGNACIONTURNO WHERE MX10_ID=?", 9000 + persona)
+        If minutos.Length = 4 Then
+            Ejecutar(t.Base, "INSERT INTO MX10_ASIGNACIONTURNO (MX10_ID, MX00_IDCLIENTE, MX01_ID, MX04_ID, MX10_FECHA, MX10_FH1, MX10_FH2, MX10_FH3, MX10_FH4, FECHAACTUALIZACION) VALUES (?, 1, ?, 1, ?, ?, ?, ?, ?, ?)",
+                     9000 + persona, persona, Today, Now.AddMinutes(minutos(0)), Now.AddMinutes(minutos(1)), Now.AddMinutes(minutos(2)), Now.AddMinutes(minutos(3)), Now)
+        End If
+    End Sub
+End Module
