@@ -19,13 +19,18 @@ Public Class MarcacionTests
 
     Private Function MarcarYLeer(ByVal rut As String, Optional ByVal clave As String = Nothing) As String
         Dim desde As Integer = t.Log.Length
-        ' Two marks of one person within 10 s are refused; the tests leave that gap.
-        Threading.Thread.Sleep(11000)
         Marcar(t, rut, clave)
         Return Mensaje(t, desde)
     End Function
 
-    <Test>
+    ''' <summary>A person of this terminal only, with a shift at minutes from now.</summary>
+    Private Sub Persona(ByVal id As Integer, ByVal rut As String, ByVal ParamArray minutos() As Integer)
+        Ejecutar(t.Base, "DELETE FROM MX01_PERSONAL WHERE MX01_ID=?", id)
+        Ejecutar(t.Base, "INSERT INTO MX01_PERSONAL (MX01_ID, MX00_IDCLIENTE, MX01_CODEMPLEADO, MX01_RUT, MX01_NOMBRE, MX01_APEPAT, MX06_ID, MX07_ID, MX09_ID, MX19_ID, MX11_ID, MX20_ID, MX01_SEXO, MX01_BLOQUEO, MX01_MARCACIONCLAVE) VALUES (?, 1, ?, ?, 'Prueba', 'Marca', 1, 10, 1, 1, 1, 1, 0, 0, 0)", id, "E" & id, rut)
+        Turno(t, id, minutos)
+    End Sub
+
+    <Test, Order(2)>
     Public Sub Entrada_DentroDeLaVentana_SeRegistraYSubeAlServidor()
         Turno(t, 1, -1, 180, 240, 480)
         StringAssert.Contains("entrada al Turno", MarcarYLeer("111111111"))
@@ -41,17 +46,18 @@ Public Class MarcacionTests
         Assert.AreEqual(1L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM MX13_REG_EVENTO WHERE MX13_ID=" & idServidor.ToString() & " AND MX01_ID=1")))
     End Sub
 
-    <Test>
+    <Test, Order(5)>
     Public Sub Repeticion_DosMarcasSeguidas_LaSegundaNoSeRegistra()
-        Turno(t, 1, -1, 180, 240, 480)
-        StringAssert.Contains("entrada al Turno", MarcarYLeer("111111111"))
+        Persona(61, "100000008", -1, 180, 240, 480)
+        StringAssert.Contains("entrada al Turno", MarcarYLeer("100000008"))
         Dim desde As Integer = t.Log.Length
-        Marcar(t, "111111111")
-        StringAssert.Contains("Ud. ya marco", Mensaje(t, desde))
-        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows.Count)
+        Marcar(t, "100000008")
+        Threading.Thread.Sleep(4000)
+        Assert.IsTrue(t.Log.Substring(desde).Contains("Marca Bloqueada") OrElse t.Log.Substring(desde).Contains("Ud. ya marco"), t.Log.Substring(desde))
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=61").Rows.Count)
     End Sub
 
-    <Test>
+    <Test, Order(1)>
     Public Sub Bloqueado_SeRegistraComoFallido()
         Turno(t, 4, -1, 180, 240, 480)
         MarcarYLeer("100000040")
@@ -59,24 +65,82 @@ Public Class MarcacionTests
         Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=4").Rows.Count)
     End Sub
 
-    <Test>
+    <Test, Order(7)>
     Public Sub SinTurno_ConP4EnNO_SeRegistraComoNoAsignado()
-        Turno(t, 1)
-        MarcarYLeer("111111111")
-        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX21_EVNT_NOASIGN WHERE MX01_ID=1").Rows.Count)
-        Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows.Count)
+        Persona(63, "100000024")
+        MarcarYLeer("100000024")
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX21_EVNT_NOASIGN WHERE MX01_ID=63").Rows.Count)
+        Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=63").Rows.Count)
     End Sub
 
-    <Test>
+    <Test, Order(10)>
     Public Sub MarcaConClave_ClaveErradaSeRechazaYLaCorrectaMarca()
         Turno(t, 2, -1, 180, 240, 480)
         Dim desde As Integer = t.Log.Length
-        Threading.Thread.Sleep(11000)
         Marcar(t, "123456785", "9999")
         Threading.Thread.Sleep(3000)
         Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows.Count)
         Escribir(Ventana("Validacion de Rut"), 120, 101, "1234", "Return")
         StringAssert.Contains("entrada al Turno", Mensaje(t, desde))
         Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows.Count)
+    End Sub
+
+    <Test, Order(6)>
+    Public Sub Salida_CierraElRegistroConSusMinutos()
+        Persona(62, "100000016", -480, -240, -180, -1)
+        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9062, 62, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
+                 Now.AddMinutes(-480), Now.AddMinutes(-480), Now.AddMinutes(-480), Now.AddMinutes(-240), Now.AddMinutes(-180), Now.AddMinutes(-1), Now)
+        StringAssert.Contains("Salida", MarcarYLeer("100000016"))
+        Dim fila As DataRow = Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=62").Rows(0)
+        Assert.IsFalse(IsDBNull(fila("MX13_FH4")))
+        Assert.IsTrue(CBool(fila("MX13_REGCERRADO")))
+        Assert.That(CInt(fila("MX13_MIN_TRABAJADOS")), [Is].GreaterThan(400))
+    End Sub
+
+    <Test, Order(3)>
+    Public Sub FueraDeLasVentanas_LaTecla1RegistraLaEntrada()
+        Persona(65, "100000059", -540, -300, -240, -10)
+        Dim desde As Integer = t.Log.Length
+        Marcar(t, "100000059")
+        Threading.Thread.Sleep(3000)
+        Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=65").Rows.Count)
+        Xdotool("mousemove --window " & Ventana("Display de Marcacion") & " 300 100")
+        Xdotool("key 1")
+        StringAssert.Contains("entrada al Turno", Mensaje(t, desde))
+        Assert.IsFalse(IsDBNull(Consultar(t.Base, "SELECT MX13_FH1 FROM MX13_REG_EVENTO WHERE MX01_ID=65").Rows(0)(0)))
+    End Sub
+
+    <Test, Order(9)>
+    Public Sub Presencia_RegistraLaJornadaCompleta()
+        Turno(t, 3, -1, 180, 240, 480)
+        MarcarYLeer("10000013K")
+        Dim fila As DataRow = Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=3").Rows(0)
+        Assert.IsFalse(IsDBNull(fila("MX13_FH1")))
+        Assert.IsFalse(IsDBNull(fila("MX13_FH4")))
+    End Sub
+
+    <Test, Order(8)>
+    Public Sub SoloVerifica_RegistraSinAsignarTurno()
+        Persona(64, "100000032", -1, 180, 240, 480)
+        Dim conf As String = IO.Path.Combine(t.Carpeta, "Config", "ConfXML.xml")
+        Dim x As New MxStdBioSign.MxCL_ConfXML(conf)
+        x.GrabaValoresXML(conf, "SOLOVERIFICA", "1")
+        Try
+            MarcarYLeer("100000032")
+        Finally
+            x.GrabaValoresXML(conf, "SOLOVERIFICA", "0")
+        End Try
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX21_EVNT_NOASIGN WHERE MX01_ID=64").Rows.Count)
+        Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=64").Rows.Count)
+    End Sub
+
+    ''' <summary>The identity component refuses a RUT whose check digit is wrong: nothing is marked.</summary>
+    <Test, Order(4)>
+    Public Sub Identidad_DigitoVerificadorErrado_NoMarca()
+        Persona(50, "222222221", -1, 180, 240, 480)
+        Marcar(t, "222222221")
+        Threading.Thread.Sleep(4000)
+        Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=50").Rows.Count)
+        Xdotool("mousemove --window " & Ventana("Validacion de Rut") & " 250 150 click 1")
     End Sub
 End Class

@@ -66,3 +66,42 @@ Public Class ServidorTests
         Assert.AreEqual(idServidor, Consultar(otra, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0))
     End Sub
 End Class
+
+<TestFixture>
+Public Class LibreriasTests
+    ''' <summary>Job 19: the full, unfragmented sync down inserts the client's rows, then updates them by key.</summary>
+    <Test>
+    Public Sub SincronizacionBajadaCompleta_InsertaYActualizaPorClave()
+        Dim conf As String = NuevaConfig()
+        Dim archivo As String = NuevaBase()
+        Using cn As New OleDbConnection(CadenaJet(archivo))
+            cn.Open()
+            Call New MxSincronizacion.MxCL_Sincronizacion(PuntoPrueba, ClavePunto).SincronizacionBajada(cn, New MxStdBioSign.MxCL_ConfXML(conf), "")
+        End Using
+        Assert.AreEqual(4, Consultar(archivo, "SELECT * FROM MX01_PERSONAL").Rows.Count)
+        Assert.AreEqual("DIURNO", Consultar(archivo, "SELECT MX04_NOMBRE FROM MX04_TURNO WHERE MX04_ID=1").Rows(0)(0))
+
+        Servidor.EjecutarEnServidor("UPDATE MX04_TURNO SET MX04_NOMBRE='NOCTURNO', FECHAACTUALIZACION=datetime('now','localtime','+1 minute') WHERE MX04_ID=1")
+        Try
+            Using cn As New OleDbConnection(CadenaJet(archivo))
+                cn.Open()
+                Call New MxSincronizacion.MxCL_Sincronizacion(PuntoPrueba, ClavePunto).SincronizacionBajada(cn, New MxStdBioSign.MxCL_ConfXML(conf), "")
+            End Using
+            Assert.AreEqual("NOCTURNO", Consultar(archivo, "SELECT MX04_NOMBRE FROM MX04_TURNO WHERE MX04_ID=1").Rows(0)(0))
+            Assert.AreEqual(1, Consultar(archivo, "SELECT * FROM MX04_TURNO").Rows.Count)
+        Finally
+            Servidor.EjecutarEnServidor("UPDATE MX04_TURNO SET MX04_NOMBRE='DIURNO' WHERE MX04_ID=1")
+        End Try
+    End Sub
+
+    ''' <summary>Job 20: the user check at the server gives the user's ids for the right password only.</summary>
+    <Test>
+    Public Sub ValidarUsuarioServidor_ClaveCorrectaYErrada()
+        Dim v As New MxStdBioSign.MxCl_Validar(PuntoPrueba, ClavePunto)
+        v.urlBaseMxBiox = "http://" & Servidor.Host & "/webservice/wsMxBiox_30.asmx"
+        Assert.AreEqual(True, v.Validar_UsuarioServidor(1, "admin", "admin"))
+        Assert.AreEqual(1, v.Id_Perfil)
+        Assert.AreEqual(10, v.Id_Sucursal)
+        Assert.AreEqual(False, New MxStdBioSign.MxCl_Validar(PuntoPrueba, ClavePunto) With {.urlBaseMxBiox = v.urlBaseMxBiox}.Validar_UsuarioServidor(1, "admin", "otra"))
+    End Sub
+End Class

@@ -84,6 +84,7 @@ Public Module Pantalla
             If id <> "" Then Return id
             Threading.Thread.Sleep(500)
         End While
+        Process.Start("import", "-window root /tmp/biosign_sin_ventana.png").WaitForExit()
         Throw New Exception("No window " & titulo)
     End Function
 
@@ -104,19 +105,45 @@ End Module
 
 ''' <summary>The terminal's jobs as a user does them: its tray icon, the RUT window, the display.</summary>
 Public Module Usuario
-    ''' <summary>The terminal's visible tray icon (the only 24x24 window in the tray at the bottom).</summary>
+    ''' <summary>The terminal's main tray icon: the first (leftmost) 24x24 window in the tray at the bottom.</summary>
     Public Function IconoBandeja() As String
-        For Each id As String In Xdotool("search --onlyvisible --name """"").Split(CChar(vbLf))
-            Dim g As String = Xdotool("getwindowgeometry " & id)
-            If g.Contains("Geometry: 24x24") AndAlso CInt(g.Split(","c)(1).Split(" "c)(0)) > 900 Then Return id
-        Next
+        Dim limite As Date = Now.AddSeconds(120)
+        Do
+            Dim elegido As String = Nothing, menorX As Integer = Integer.MaxValue
+            For Each id As String In Xdotool("search --onlyvisible --name """"").Split(CChar(vbLf))
+                Dim g As String = Xdotool("getwindowgeometry " & id)
+                Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(g, "Position: (-?\d+),(-?\d+).*Geometry: 24x24", Text.RegularExpressions.RegexOptions.Singleline)
+                If m.Success AndAlso CInt(m.Groups(2).Value) > 900 AndAlso CInt(m.Groups(1).Value) < menorX Then
+                    elegido = id
+                    menorX = CInt(m.Groups(1).Value)
+                End If
+            Next
+            If elegido IsNot Nothing Then Return elegido
+            Threading.Thread.Sleep(500)
+        Loop While Now < limite
+        Xdotool("key Escape")
+        Process.Start("import", "-window root /tmp/biosign_sin_icono.png").WaitForExit()
         Throw New Exception("No tray icon")
     End Function
 
     ''' <summary>Left click on the tray icon, RUT (and key when asked) typed in the RUT window.</summary>
     Public Sub Marcar(ByVal t As Terminal, ByVal rut As String, Optional ByVal clave As String = Nothing)
-        Xdotool("mousemove --window " & IconoBandeja() & " 12 12 click 1")
-        Dim v As String = Ventana("Validacion de Rut")
+        ' The display takes the next person once it has hidden itself after the last mark
+        ' (after 7 s, or 90 s of inactivity once a mark has kept it active).
+        Dim limite As Date = Now.AddSeconds(120)
+        While Now < limite AndAlso Not t.Log.TrimEnd().EndsWith("cargando display de marcación.")
+            Threading.Thread.Sleep(500)
+        End While
+        ' A click that comes while the display is still busy is lost: the user clicks again.
+        Dim v As String = Nothing
+        For intento As Integer = 1 To 4
+            Xdotool("mousemove --window " & IconoBandeja() & " 12 12 click 1")
+            Try
+                v = Ventana("Validacion de Rut", 15)
+                Exit For
+            Catch ex As Exception When intento < 4
+            End Try
+        Next
         Escribir(v, 120, 66, rut, "Return")
         If clave IsNot Nothing Then
             Threading.Thread.Sleep(1500)

@@ -343,11 +343,10 @@ Public Class MxCl_Procesos
                         System.IO.File.SetAttributes(PaTzip, IO.FileAttributes.Normal)
                         System.IO.File.Delete(PaTzip)
                     End If
-                    If System.IO.Directory.Exists(PaTzip) = False Then
-                        System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(PaTzip))
-                    Else
+                    If System.IO.Directory.Exists(System.IO.Path.GetDirectoryName(PaTzip)) = True Then
                         Call Limpiar_Carpeta(System.IO.Path.GetDirectoryName(PaTzip))
                     End If
+                    System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(PaTzip))
 
                     System.IO.File.Copy(PathInstall, PaTzip)
 

@@ -338,7 +338,7 @@ Partial Public Class MxFr_Display2
         Try
             If bMarcaActiva = False Then
                 frm_Marcaciones2 = New MxFr_MarcacionesDiarias2(Me)
-                frm_Marcaciones.Show()
+                frm_Marcaciones2.Show()
                 bMarcaActiva = True
             End If
         Catch ex As Exception

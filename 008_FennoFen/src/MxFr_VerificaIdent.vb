@@ -207,7 +207,7 @@ Public Class MxFr_VerificaIdent
 
         Resultado = pAutentia.Transaccion2("verifica")
         Valida = pAutentia.ParamsGet(3)
-        Nombre = pAutentia.ParamsGet(4)
+        Nombre = pAutentia.ParamsGet(8)
 
         ' An Erc of "0" is the only successful verification. 201 is treated as cancelled by the
         ' operator, and any other code as a failed check.
