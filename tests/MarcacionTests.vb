@@ -46,7 +46,7 @@ Public Class MarcacionTests
         Assert.AreEqual(1L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM MX13_REG_EVENTO WHERE MX13_ID=" & idServidor.ToString() & " AND MX01_ID=1")))
     End Sub
 
-    <Test, Order(5)>
+    <Test, Order(11)>
     Public Sub Repeticion_DosMarcasSeguidas_LaSegundaNoSeRegistra()
         Persona(61, "100000008", -1, 180, 240, 480)
         StringAssert.Contains("entrada al Turno", MarcarYLeer("100000008"))

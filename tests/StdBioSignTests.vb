@@ -88,4 +88,17 @@ Public Class OleDbJetTests
             Assert.That(fecha, [Is].EqualTo(DateTime.Now).Within(TimeSpan.FromMinutes(1)))
         End Using
     End Sub
+
+    <Test>
+    Public Sub CompactDatabase_CopiaConClaveNueva_LaClaveErradaNoAbre()
+        Dim origen As String = NuevaBase()
+        Ejecutar(origen, "INSERT INTO MX04_TURNO (MX04_ID, MX04_NOMBRE) VALUES (?, ?)", 1, "DIURNO")
+        Dim destino As String = origen & ".nueva"
+        Call New JRO.JetEngineClass().CompactDatabase(CadenaJet(origen), CadenaJet(destino, "clave"))
+        Using cn As New System.Data.OleDb.OleDbConnection(CadenaJet(destino, "otra"))
+            Assert.Catch(Sub() cn.Open())
+        End Using
+        Claves(destino) = "clave"
+        Assert.AreEqual("DIURNO", Consultar(destino, "SELECT MX04_NOMBRE FROM MX04_TURNO").Rows(0)(0))
+    End Sub
 End Class
