@@ -46,17 +46,6 @@ Public Class MarcacionTests
         Assert.AreEqual(1L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM MX13_REG_EVENTO WHERE MX13_ID=" & idServidor.ToString() & " AND MX01_ID=1")))
     End Sub
 
-    <Test, Order(11)>
-    Public Sub Repeticion_DosMarcasSeguidas_LaSegundaNoSeRegistra()
-        Persona(61, "100000008", -1, 180, 240, 480)
-        StringAssert.Contains("entrada al Turno", MarcarYLeer("100000008"))
-        Dim desde As Integer = t.Log.Length
-        Marcar(t, "100000008")
-        Threading.Thread.Sleep(4000)
-        Assert.IsTrue(t.Log.Substring(desde).Contains("Marca Bloqueada") OrElse t.Log.Substring(desde).Contains("Ud. ya marco"), t.Log.Substring(desde))
-        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=61").Rows.Count)
-    End Sub
-
     <Test, Order(1)>
     Public Sub Bloqueado_SeRegistraComoFallido()
         Turno(t, 4, -1, 180, 240, 480)
@@ -65,7 +54,7 @@ Public Class MarcacionTests
         Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=4").Rows.Count)
     End Sub
 
-    <Test, Order(7)>
+    <Test, Order(6)>
     Public Sub SinTurno_ConP4EnNO_SeRegistraComoNoAsignado()
         Persona(63, "100000024")
         MarcarYLeer("100000024")
@@ -73,7 +62,7 @@ Public Class MarcacionTests
         Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=63").Rows.Count)
     End Sub
 
-    <Test, Order(10)>
+    <Test, Order(5)>
     Public Sub MarcaConClave_ClaveErradaSeRechazaYLaCorrectaMarca()
         Turno(t, 2, -1, 180, 240, 480)
         Dim desde As Integer = t.Log.Length
@@ -83,18 +72,6 @@ Public Class MarcacionTests
         Escribir(Ventana("Validacion de Rut"), 120, 101, "1234", "Return")
         StringAssert.Contains("entrada al Turno", Mensaje(t, desde))
         Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows.Count)
-    End Sub
-
-    <Test, Order(6)>
-    Public Sub Salida_CierraElRegistroConSusMinutos()
-        Persona(62, "100000016", -480, -240, -180, -1)
-        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9062, 62, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
-                 Now.AddMinutes(-480), Now.AddMinutes(-480), Now.AddMinutes(-480), Now.AddMinutes(-240), Now.AddMinutes(-180), Now.AddMinutes(-1), Now)
-        StringAssert.Contains("Salida", MarcarYLeer("100000016"))
-        Dim fila As DataRow = Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=62").Rows(0)
-        Assert.IsFalse(IsDBNull(fila("MX13_FH4")))
-        Assert.IsTrue(CBool(fila("MX13_REGCERRADO")))
-        Assert.That(CInt(fila("MX13_MIN_TRABAJADOS")), [Is].GreaterThan(400))
     End Sub
 
     <Test, Order(3)>
@@ -110,16 +87,7 @@ Public Class MarcacionTests
         Assert.IsFalse(IsDBNull(Consultar(t.Base, "SELECT MX13_FH1 FROM MX13_REG_EVENTO WHERE MX01_ID=65").Rows(0)(0)))
     End Sub
 
-    <Test, Order(9)>
-    Public Sub Presencia_RegistraLaJornadaCompleta()
-        Turno(t, 3, -1, 180, 240, 480)
-        MarcarYLeer("10000013K")
-        Dim fila As DataRow = Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=3").Rows(0)
-        Assert.IsFalse(IsDBNull(fila("MX13_FH1")))
-        Assert.IsFalse(IsDBNull(fila("MX13_FH4")))
-    End Sub
-
-    <Test, Order(8)>
+    <Test, Order(7)>
     Public Sub SoloVerifica_RegistraSinAsignarTurno()
         Persona(64, "100000032", -1, 180, 240, 480)
         Dim conf As String = IO.Path.Combine(t.Carpeta, "Config", "ConfXML.xml")

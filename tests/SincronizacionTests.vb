@@ -63,7 +63,7 @@ Public Class ServidorTests
             cn.Open()
             Call New MxSincronizacion.MxCl_SinEventos(cn).Sincroniza_EventosServidor(1, 10, 1, CLng(PuntoPrueba), ClavePunto, conf)
         End Using
-        Assert.AreEqual(idServidor, Consultar(otra, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0))
+        Assert.AreEqual(1, Consultar(otra, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=1 AND ID_SERVIDOR=?", idServidor).Rows.Count)
     End Sub
 End Class
 

@@ -414,7 +414,8 @@ public interface IBiox30
     [OperationContract(Action = Ns.Biox30 + "/MxBioSign_BajaRegistro")] byte[] MxBioSign_BajaRegistro(string Id_Usuario, string Id_SucursalPersona, string Id_Cliente, string Id_punto, string Pass_punto);
     [OperationContract(Action = Ns.Biox30 + "/MxBioSign_SalidaCliente")]
     byte[] MxBioSign_SalidaCliente(Operaciones30 Accion, string nombre_objeto, string AuxFechaHoraStr_Filtro, string Usuario, string Password, string Id_Cliente, string Idpunto, string Pass);
-    [OperationContract(Action = Ns.Biox30 + "/MxBiox_ValidarUsuario")] DataSet MxBiox_ValidarUsuario(long Id_Cliente, string Usuario, string Clave, string Idpunto, string Pass);
+    [OperationContract(Action = Ns.Biox30 + "/MxBiox_ValidarUsuario")]
+    MxBiox_ValidarUsuarioResult MxBiox_ValidarUsuario(long Id_Cliente, string Usuario, string Clave, string Idpunto, string Pass);
 }
 
 public class Biox30 : IBiox30
@@ -448,7 +449,7 @@ public class Biox30 : IBiox30
     }
 
     /// <summary>The user's MX20_ID and MX11_ID when the MD5 of the password matches.</summary>
-    public DataSet MxBiox_ValidarUsuario(long Id_Cliente, string Usuario, string Clave, string Idpunto, string Pass)
+    public MxBiox_ValidarUsuarioResult MxBiox_ValidarUsuario(long Id_Cliente, string Usuario, string Clave, string Idpunto, string Pass)
     {
         Punto.Validar(Idpunto, Pass);
         var dt = Datos.Consultar("SRV_USUARIO", "SELECT MX20_ID, MX11_ID FROM SRV_USUARIO WHERE MX00_IDCLIENTE=@p0 AND USUARIO=@p1 AND UPPER(CLAVE_MD5)=UPPER(@p2)",
@@ -456,8 +457,18 @@ public class Biox30 : IBiox30
         dt.TableName = "USUARIO";
         var ds = new DataSet("NewDataSet");
         ds.Tables.Add(dt);
-        return ds;
+        return new MxBiox_ValidarUsuarioResult { Datos = ds };
     }
+}
+
+/// <summary>A DataSet answered under the element name the client's proxy reads.</summary>
+[XmlRoot("MxBiox_ValidarUsuarioResult")]
+public class MxBiox_ValidarUsuarioResult : IXmlSerializable
+{
+    public DataSet Datos = new DataSet();
+    public System.Xml.Schema.XmlSchema GetSchema() => null;
+    public void ReadXml(System.Xml.XmlReader reader) => ((IXmlSerializable)Datos).ReadXml(reader);
+    public void WriteXml(System.Xml.XmlWriter writer) => ((IXmlSerializable)Datos).WriteXml(writer);
 }
 
 [ServiceContract(Namespace = Ns.Biox20)]
