@@ -1,18 +1,18 @@
 Imports NUnit.Framework
 
-''' <summary>Jobs 3 to 6: identify and mark from the tray icon, on one running terminal.</summary>
+''' <summary>Jobs 3 to 6: identify and mark from the tray icon, each on a terminal of its own.</summary>
 <TestFixture>
 Public Class MarcacionTests
     Private t As Terminal
 
-    <OneTimeSetUp>
+    <SetUp>
     Public Sub Iniciar()
         t = New Terminal()
         t.Iniciar("FennoFen.exe")
         Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
     End Sub
 
-    <OneTimeTearDown>
+    <TearDown>
     Public Sub Detener()
         t.Detener()
     End Sub
