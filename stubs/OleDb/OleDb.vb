@@ -615,7 +615,7 @@ Namespace System.Data.OleDb
             _comando.Dispose()
         End Sub
 
-        ''' <summary>Declared sizes (TEXT(14)), date types and AutoNumber keys, as Jet gives them.</summary>
+        ''' <summary>As Mono.Data.Sqlite gives it: sizes from the declared types (TEXT(14)), dates, AutoNumber keys, as Jet does.</summary>
         Public Overrides Function GetSchemaTable() As DataTable
             Return _lector.GetSchemaTable()
         End Function
