@@ -41,4 +41,18 @@ Public Class InicioTests
             t.Detener()
         End Try
     End Sub
+
+    ''' <summary>Job 1's single-instance check: a second start while one runs ends at once.</summary>
+    <Test>
+    Public Sub Inicio_SegundaCopiaTermina()
+        Dim t As New Terminal()
+        Try
+            t.Iniciar("FennoFen.exe")
+            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            Assert.IsTrue(t.Iniciar("FennoFen.exe").WaitForExit(60000))
+            StringAssert.Contains("No se pudo validar proceso unico", t.Log)
+        Finally
+            t.Detener()
+        End Try
+    End Sub
 End Class

@@ -14,7 +14,7 @@ Module MxMd_FuncionesGenerales
         Dim Retorno As Boolean = False
         Dim p() As Process
         ' Names are matched without the .exe extension.
-        p = Process.GetProcessesByName(Aplicacion)
+        p = MxStdBioSign.ProcesosPorNombre(Aplicacion)
         For Each Proceso In p
             Try
                 ' Reading MainModule throws for processes this one cannot inspect; those are not
@@ -32,7 +32,7 @@ Module MxMd_FuncionesGenerales
         Dim NombreProceso As String
         Dim Proceso As Process
         Dim Retorno As Boolean = False
-        Dim ProcesosAplicacion() As Process = Process.GetProcessesByName(Aplicacion)
+        Dim ProcesosAplicacion() As Process = MxStdBioSign.ProcesosPorNombre(Aplicacion)
         Try
             For Each Proceso In ProcesosAplicacion
                 ' Throws for a process that cannot be inspected, which skips the remaining kills

@@ -85,7 +85,7 @@ Partial Public Class MxFr_StatusDownload
         Try
 
             ProcesoID = System.Diagnostics.Process.GetCurrentProcess.Id
-            Procesos = System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)
+            Procesos = MxStdBioSign.ProcesosPorNombre(System.Diagnostics.Process.GetCurrentProcess.ProcessName)
 
 
         Catch

@@ -51,7 +51,7 @@ Public Module MxFx_Funciones
         lprocExaminado = New System.Diagnostics.Process()
         For Each lproEst In Diagnostics.Process.GetProcesses()
             Try
-                If UCase(lproEst.ProcessName) = (Nombre_Aplicacion.ToUpper) Then
+                If MxStdBioSign.EsProceso(lproEst, Nombre_Aplicacion) Then
                     lproc = lproEst
                     Exit For
                 End If

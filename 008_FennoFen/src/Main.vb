@@ -445,7 +445,7 @@ Module Main
         Dim Proceso As Process
         For Each Proceso In Process.GetProcesses()
             Try
-                If UCase(Proceso.ProcessName) = Nombre_Proceso.ToUpper() Then
+                If MxStdBioSign.EsProceso(Proceso, Nombre_Proceso) Then
                     Proceso_OnOff = True
                     Exit For
                 End If

@@ -232,7 +232,7 @@ Module MxFc_Generales
         ProcessID = System.Diagnostics.Process.GetCurrentProcess.Id
         ' GetProcessesByName includes this process, so a length above 1 means at least one other
         ' process with the same name, whatever program it belongs to.
-        Dim proces() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)
+        Dim proces() As System.Diagnostics.Process = MxStdBioSign.ProcesosPorNombre(System.Diagnostics.Process.GetCurrentProcess.ProcessName)
 
         If proces.Length > 1 Then
             Dim appconfxml As New MxStdBioSign.MxCL_ConfXML(FileConf)
