@@ -55,4 +55,25 @@ Public Class InicioTests
             t.Detener()
         End Try
     End Sub
+
+    ''' <summary>Job 17: RunAppBioSign -Run ends the running FennoFen and starts it again from its folder.</summary>
+    <Test>
+    Public Sub RunAppBioSign_ReiniciaFennoFen()
+        Dim t As New Terminal()
+        Try
+            Dim primero As Process = t.Iniciar("FennoFen.exe")
+            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            Assert.IsTrue(t.Iniciar("RunAppBioSign.exe", "-Run").WaitForExit(60000))
+            Assert.IsTrue(primero.WaitForExit(10000))
+            Dim inicio As Integer = t.Log.Length
+            Dim limite As Date = Now.AddSeconds(90)
+            While Now < limite AndAlso Not t.Log.Substring(inicio).Contains("Mensaje Display")
+                Threading.Thread.Sleep(500)
+            End While
+            StringAssert.Contains("Se inicio la Aplicaci", t.Log.Substring(inicio))
+            Assert.IsTrue(t.Iniciar("RunAppBioSign.exe").WaitForExit(30000))
+        Finally
+            t.Detener()
+        End Try
+    End Sub
 End Class

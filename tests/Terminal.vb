@@ -58,9 +58,10 @@ Public Class Terminal
         For Each p As Process In Procesos
             If Not p.HasExited Then p.Kill()
         Next
-        For Each p As Process In Process.GetProcessesByName("FennoFen")
+        ' Programs this terminal's programs started (FennoFen again, RunAppBioSign): by their command line.
+        For Each p As Process In Process.GetProcesses()
             Try
-                If p.StartInfo.WorkingDirectory = "" Then p.Kill()
+                If File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains(Carpeta) Then p.Kill()
             Catch ex As Exception
             End Try
         Next

@@ -15,7 +15,7 @@ Partial Public Class MxFr_Reinicio
 
     Private Sub MxFr_Reinicio_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The relaunch path comes from this helper's own startup folder.
-        ExecInstall = DirWork & "\FennoFen.exe"
+        ExecInstall = IO.Path.Combine(DirWork, "FennoFen.exe")
         Me.Visible = False
         TmrGrafico = New Timers.Timer
         TmrGrafico.Interval = 300
@@ -25,9 +25,11 @@ Partial Public Class MxFr_Reinicio
         ForzarCierre(NombreAplicacion, ExecInstall)
         TmrGrafico.Stop()
         ni_conexion.Visible = False
-        ' Must be set before Close, or the Closing handler cancels it.
+        ' Must be set before Close, or the Closing handler cancels it. The close is queued until
+        ' Load has returned: Mono's Application.Run shows the form after Load and fails on a
+        ' form already closed.
         Salir = True
-        Me.Close()
+        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
 
     End Sub
     Private [Iterator] As Long = 0

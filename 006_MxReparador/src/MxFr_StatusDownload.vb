@@ -107,7 +107,7 @@ Partial Public Class MxFr_StatusDownload
 
                         Lect_Conf_FileXml.EscribirLog(MxVar_Entorno.DirLog, "------------------------------------------------------", 1)
 
-                        Shell("""" & MxVar_Entorno.DirWork & "\RunAppBioSign.exe"" -Run", AppWinStyle.MinimizedFocus, False)
+                        Shell("""" & IO.Path.Combine(MxVar_Entorno.DirWork, "RunAppBioSign.exe") & """ -Run", AppWinStyle.MinimizedFocus, False)
                         End
                     Catch ex As Exception
                         Flag_ProcesoUnico = True

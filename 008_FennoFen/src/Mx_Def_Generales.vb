@@ -237,7 +237,7 @@ Module Mx_Def_Generales
             Try
                 'Se Abre otra instancia y se cierrra el proceso actual.
 
-                Shell("""" & DirWork & "\RunAppBioSign.exe"" -Run", vbMinimizedFocus)
+                Shell("""" & IO.Path.Combine(DirWork, "RunAppBioSign.exe") & """ -Run", vbMinimizedFocus)
                 End
             Catch ex As Exception
                 XMLConf.EscribirLog(DirLog, "------------------------------------------------------", 1)
@@ -284,7 +284,7 @@ Module Mx_Def_Generales
                     ' Shell raises an exception if RunAppBioSign.exe cannot be started. End is
                     ' therefore reached only after the new instance was launched, and it ends this
                     ' process at once without closing forms.
-                    Shell("""" & DirWork & "\RunAppBioSign.exe"" -Run", vbMinimizedFocus)
+                    Shell("""" & IO.Path.Combine(DirWork, "RunAppBioSign.exe") & """ -Run", vbMinimizedFocus)
                     End
                 Catch ex As Exception
                     XMLConf.EscribirLog(DirLog, "------------------------------------------------------", 1)
@@ -316,7 +316,7 @@ Module Mx_Def_Generales
 
                 Try
                     'Se Abre otra instancia y se cierrra el proceso actual.
-                    Shell("""" & DirWork & "\RunAppBioSign.exe"" -Run", vbMinimizedFocus)
+                    Shell("""" & IO.Path.Combine(DirWork, "RunAppBioSign.exe") & """ -Run", vbMinimizedFocus)
                     End
                 Catch ex As Exception
                     XMLConf.EscribirLog(DirLog, "------------------------------------------------------", 1) 'CODIGO NUEVO SE AGREGO DIM 
