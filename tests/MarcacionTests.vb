@@ -111,4 +111,82 @@ Public Class MarcacionTests
         Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=50").Rows.Count)
         Xdotool("mousemove --window " & Ventana("Validacion de Rut") & " 250 150 click 1")
     End Sub
+
+    ''' <summary>The day's last mark: an open record with entry and lunch marks gets its exit, is
+    ''' closed and its minutes are computed (calculos_Registros): 8 hours less the hour's lunch.</summary>
+    <Test, Order(8)>
+    Public Sub Salida_CierraElRegistroConSusMinutos()
+        Persona(66, "100000067", -480, -240, -180, 0)
+        Dim e As Date = Now.AddMinutes(-480), sc As Date = Now.AddMinutes(-240), ec As Date = Now.AddMinutes(-180)
+        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH2, MX13_FH3, MX13_FH1_REAL, MX13_FH2_REAL, MX13_FH3_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9066, 66, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
+                 e, sc, ec, e, sc, ec, e, sc, ec, Now, Now)
+        StringAssert.Contains("su Salida", MarcarYLeer("100000067"))
+        Dim fila As DataRow = Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=66").Rows(0)
+        Assert.IsFalse(IsDBNull(fila("MX13_FH4")))
+        Assert.AreNotEqual(0, CInt(fila("MX13_REGCERRADO")))
+        Assert.That(CInt(fila("MX13_MIN_TRABAJADOS")), [Is].InRange(415, 425))
+    End Sub
+
+    ''' <summary>Presence staff get the whole day in one row.</summary>
+    <Test, Order(9)>
+    Public Sub Presencia_RegistraElDiaCompleto()
+        Turno(t, 3, -1, 180, 240, 480)
+        StringAssert.Contains("Registrado correctamente", MarcarYLeer("10000013K"))
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=3").Rows.Count)
+    End Sub
+
+    ''' <summary>A justified absence today: the mark is refused and kept as failed.</summary>
+    <Test, Order(10)>
+    Public Sub AusenciaJustificada_SeRegistraComoFallido()
+        Turno(t, 1, -1, 180, 240, 480)
+        Ejecutar(t.Base, "INSERT INTO MX22_JUSTIFICACION (MX22_ID, MX00_IDCLIENTE, MX14_ID, MX01_ID, MX22_FECHA1, MX22_FECHA2, MX22_OBS) VALUES (1, 1, 1, 1, ?, ?, 'Vacaciones')", Today.AddDays(-1), Today.AddDays(1))
+        StringAssert.Contains("ausencia", MarcarYLeer("111111111"))
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX12_EVNT_FALLIDO").Rows.Count)
+        Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows.Count)
+    End Sub
+
+    ''' <summary>The repeat-mark guard: the same person again within the lapse is refused.</summary>
+    <Test, Order(11)>
+    Public Sub MarcaRepetida_SeRechaza()
+        Turno(t, 1, -1, 180, 240, 480)
+        StringAssert.Contains("entrada al Turno", MarcarYLeer("111111111"))
+        StringAssert.Contains("2 marcaciones tan seguidas", MarcarYLeer("111111111"))
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows.Count)
+    End Sub
+
+    ''' <summary>An unknown RUT is refused in the RUT window: nothing is recorded.</summary>
+    <Test, Order(12)>
+    Public Sub RutDesconocido_SeRechaza()
+        Marcar(t, "100000075")
+        Ventana("Persona no reconocida en la base BioSign", 20)
+        Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO").Rows.Count)
+    End Sub
+
+    ''' <summary>Job 4: outside the windows, with no button pressed, the automatic mark comes after 85 s.</summary>
+    <Test, Order(13)>
+    Public Sub FueraDeLasVentanas_SinTecla_MarcaSolaA85Segundos()
+        Persona(67, "100000083", -540, -300, -240, -10)
+        Dim desde As Integer = t.Log.Length
+        Marcar(t, "100000083")
+        Threading.Thread.Sleep(60000)
+        Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=67").Rows.Count)
+        StringAssert.Contains("entrada al Turno", Mensaje(t, desde, 60))
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=67").Rows.Count)
+    End Sub
+
+    ''' <summary>Job 5: key marking from the menu, in MxFr_MarcacionClave.</summary>
+    <Test, Order(14)>
+    Public Sub MarcacionConClave_DesdeElMenu()
+        Turno(t, 2, -1, 180, 240, 480)
+        Dim desde As Integer = t.Log.Length
+        Menu(8)
+        Dim v As String = Ventana("Marcaci.n con Clave", 30)
+        Clic(v, 304, 144, 67)
+        Xdotool("type --delay 50 123456785")
+        Clic(v, 304, 144, 103)
+        Xdotool("type --delay 50 1234")
+        Clic(v, 304, 92, 150)
+        StringAssert.Contains("entrada al Turno", Mensaje(t, desde))
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows.Count)
+    End Sub
 End Class

@@ -89,6 +89,18 @@ Public Module Pantalla
         Throw New Exception("No window " & titulo)
     End Function
 
+    ''' <summary>Clicks a form's point given as in its designer, for a form designed that wide: Mono
+    ''' widens forms by its font (AutoScaleBaseSize), not their height. The client area is the
+    ''' window's first child (xwininfo -tree: size, then position on the screen).</summary>
+    Public Sub Clic(ByVal ventana As String, ByVal anchoDiseno As Integer, ByVal x As Integer, ByVal y As Integer)
+        Dim p As Process = Process.Start(New ProcessStartInfo("xwininfo", "-tree -id " & ventana) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim arbol As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(arbol, "\(\)\s+(\d+)x\d+\+-?\d+\+-?\d+\s+\+(-?\d+)\+(-?\d+)")
+        Xdotool("mousemove " & (CInt(m.Groups(2).Value) + x * CInt(m.Groups(1).Value) \ anchoDiseno) & " " & (CInt(m.Groups(3).Value) + y) & " click 1")
+        Threading.Thread.Sleep(300)
+    End Sub
+
     ''' <summary>Clicks at a point of a window, then types the text and presses the keys.</summary>
     Public Sub Escribir(ByVal ventana As String, ByVal x As Integer, ByVal y As Integer, ByVal texto As String, ParamArray teclas() As String)
         Xdotool("mousemove --window " & ventana & " " & x & " " & y)
@@ -150,6 +162,17 @@ Public Module Usuario
             Threading.Thread.Sleep(1500)
             Escribir(v, 120, 101, clave, "Return")
         End If
+    End Sub
+
+    ''' <summary>Right click on the tray icon, then a click on the menu's item (0 Inicio, 1 Marcaciones
+    ''' Diarias, 2 Forzar Sincronización, 3 Tickets, 4 Verificación, 5 Reparar, 6 Acerca de, 7 Salir, 8 Marcación con Clave).</summary>
+    Public Sub Menu(ByVal item As Integer)
+        Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(Xdotool("getwindowgeometry " & IconoBandeja()), "Position: (-?\d+),(-?\d+)")
+        Dim x As Integer = CInt(m.Groups(1).Value) + 12, y As Integer = CInt(m.Groups(2).Value) + 12
+        Xdotool("mousemove " & x & " " & y & " click 3")
+        Threading.Thread.Sleep(1500)
+        ' The menu opens upwards from the click: nine items of 19 pixels.
+        Xdotool("mousemove " & (x + 48) & " " & (y - 164 + 19 * item) & " click 1")
     End Sub
 
     ''' <summary>The display's message after the log's current end.</summary>

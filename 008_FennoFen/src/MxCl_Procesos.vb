@@ -336,8 +336,8 @@ Public Class MxCl_Procesos
         If VersionSW <> VerNewSetup Then
             Try
                 Call TimerProceso.Stop()
-                PathInstall = DirWork & "\Update" & "\" & VerNewSetup & "\" & "SetupBioSign.bio"
-                PaTzip = DirWork & "\Update" & "\" & VerNewSetup & "\Zip" & "\SetupBioSign.zip"
+                PathInstall = IO.Path.Combine(DirWork, "Update", VerNewSetup, "SetupBioSign.bio")
+                PaTzip = IO.Path.Combine(DirWork, "Update", VerNewSetup, "Zip", "SetupBioSign.zip")
                 If System.IO.File.Exists(PathInstall) = True Then
                     If System.IO.File.Exists(PaTzip) = True Then
                         System.IO.File.SetAttributes(PaTzip, IO.FileAttributes.Normal)
@@ -350,7 +350,7 @@ Public Class MxCl_Procesos
 
                     System.IO.File.Copy(PathInstall, PaTzip)
 
-                    PathCarpetabioSign = DirWork & "\Update" & "\" & VerNewSetup & "\InstallClienteBioSign.exe"
+                    PathCarpetabioSign = IO.Path.Combine(DirWork, "Update", VerNewSetup, "InstallClienteBioSign.exe")
 
                     If System.IO.File.Exists(PaTzip) = True Then
                         Call MxFc_Zip.Descomprimir(VerNewSetup, DirWork, False, False)

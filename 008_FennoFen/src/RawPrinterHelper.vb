@@ -1,19 +1,16 @@
-Imports System.Drawing.Printing
-
 ''' <summary>
-''' Sends a ticket's text to a printer by name, through the framework's printing.
+''' Sends a ticket's text to a printer by name as it is (a raw job, no drawing), through the
+''' printing system's lp command (CUPS).
 ''' </summary>
 Public Class RawPrinterHelper
     Public Shared Function SendStringToPrinter(ByVal szPrinterName As String, ByVal szString As String) As Boolean
-        Dim Documento As New PrintDocument
-        Documento.PrinterSettings.PrinterName = szPrinterName
-        Documento.DocumentName = "Ticket BioSign"
-        AddHandler Documento.PrintPage, Sub(sender As Object, e As PrintPageEventArgs)
-                                            Using Fuente As New Font("Courier New", 8)
-                                                e.Graphics.DrawString(szString, Fuente, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top)
-                                            End Using
-                                        End Sub
-        Documento.Print()
-        Return True
+        Dim Inicio As New ProcessStartInfo("lp", "-d """ & szPrinterName & """ -o raw") With {.UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
+        Using Lp As Process = Process.Start(Inicio)
+            Lp.StandardInput.Write(szString)
+            Lp.StandardInput.Close()
+            Lp.StandardOutput.ReadToEnd()
+            Lp.WaitForExit()
+            Return Lp.ExitCode = 0
+        End Using
     End Function
 End Class

@@ -1,0 +1,47 @@
+Imports System.IO
+Imports NUnit.Framework
+
+<TestFixture>
+Public Class ProcesosTests
+    ''' <summary>Jobs 12 and 13: the periodic process (MX18 P7 = 300 s, the shortest interval the code
+    ''' takes) uploads the log and purges when the server asks, reports the version, downloads the
+    ''' version the server publishes and shows the notice; its link runs the package's installer.</summary>
+    <Test>
+    Public Sub Periodico_DescargaVersionYElAvisoLaInstala()
+        Dim t As New Terminal()
+        Try
+            Ejecutar(t.Base, "UPDATE MX18_CONFIGURACION SET MX18_P7=300")
+            Servidor.EjecutarEnServidor("UPDATE SRV_CONFIG SET VALOR='1.3.4' WHERE CLAVE='VERSION'")
+            Servidor.EjecutarEnServidor("UPDATE SRV_PUNTO SET LOGARCHIVO=1, BORRAREGISTROS=1, VERSION=NULL WHERE MX05_ID=101")
+            t.Iniciar("FennoFen.exe")
+            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            Assert.IsTrue(t.Esperar("Se descargó correctamente la versión del Servidor1.3.4", 420), t.Log)
+
+            Dim conf As String = File.ReadAllText(Path.Combine(t.Carpeta, "Config", "ConfXML.xml"))
+            StringAssert.Contains("<NEWVERSION>1.3.4</NEWVERSION>", conf)
+            Assert.IsTrue(File.Exists(Path.Combine(t.Carpeta, "Update", "1.3.4", "SetupBioSign.bio")))
+            Assert.AreEqual(0L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT LOGARCHIVO + BORRAREGISTROS FROM SRV_PUNTO WHERE MX05_ID=101")))
+            Assert.AreEqual(1L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM SRV_LOGARCHIVO WHERE MX05_ID=101")))
+            Assert.AreEqual("1.3.3", Servidor.ConsultarServidor("SELECT VERSION FROM SRV_PUNTO WHERE MX05_ID=101"))
+
+            ' The notice's link, in the notice at the bottom right.
+            Dim aviso As String = ""
+            Dim limite As Date = Now.AddSeconds(30)
+            While aviso = "" AndAlso Now < limite
+                aviso = Xdotool("search --onlyvisible --name ""^Actualizador$""").Split(CChar(vbLf))(0)
+                Threading.Thread.Sleep(500)
+            End While
+            Clic(aviso, 152, 72, 92)
+            Dim registro As String = Path.Combine(t.Carpeta, "Update", "1.3.4", "InstallClienteBioSign.log")
+            limite = Now.AddSeconds(60)
+            While Now < limite AndAlso Not File.Exists(registro)
+                Threading.Thread.Sleep(500)
+            End While
+            Assert.IsTrue(File.Exists(registro), t.Log)
+            StringAssert.Contains("FennoFen 1.3.4", File.ReadAllText(registro))
+        Finally
+            Servidor.EjecutarEnServidor("UPDATE SRV_CONFIG SET VALOR='1.3.3' WHERE CLAVE='VERSION'")
+            t.Detener()
+        End Try
+    End Sub
+End Class
