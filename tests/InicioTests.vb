@@ -76,4 +76,27 @@ Public Class InicioTests
             t.Detener()
         End Try
     End Sub
+
+    ''' <summary>Job 14: the restart time the server sets (DameFechaHoraReinicio, read at start-up):
+    ''' when it comes, FennoFen starts RunAppBioSign -Run and ends, and FennoFen starts again.</summary>
+    <Test>
+    Public Sub Reinicio_ALaHoraDelServidor_VuelveAIniciar()
+        Dim t As New Terminal()
+        Servidor.EjecutarEnServidor("UPDATE SRV_PUNTO SET FHREINICIO=@p0 WHERE MX05_ID=101", Now.AddSeconds(50).ToString("yyyy-MM-dd HH:mm:ss"))
+        Try
+            Dim primero As Process = t.Iniciar("FennoFen.exe")
+            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            Assert.IsTrue(primero.WaitForExit(120000), t.Log)
+            Dim reinicio As Integer = t.Log.IndexOf("Se Reinicio Remotamente la aplicaci")
+            Assert.That(reinicio, [Is].GreaterThan(0), t.Log)
+            Dim limite As Date = Now.AddSeconds(90)
+            While Now < limite AndAlso Not t.Log.Substring(reinicio).Contains("Mensaje Display")
+                Threading.Thread.Sleep(500)
+            End While
+            StringAssert.Contains("Se inicio la Aplicaci", t.Log.Substring(reinicio))
+        Finally
+            Servidor.EjecutarEnServidor("UPDATE SRV_PUNTO SET FHREINICIO=NULL WHERE MX05_ID=101")
+            t.Detener()
+        End Try
+    End Sub
 End Class

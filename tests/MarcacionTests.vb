@@ -180,7 +180,7 @@ Public Class MarcacionTests
         Turno(t, 2, -1, 180, 240, 480)
         Dim desde As Integer = t.Log.Length
         Menu(8)
-        Dim v As String = Ventana("Marcaci.n con Clave", 30)
+        Dim v As String = Ventana("con Clave ::", 30)
         Clic(v, 304, 144, 67)
         Xdotool("type --delay 50 123456785")
         Clic(v, 304, 144, 103)

@@ -81,4 +81,23 @@ Public Class MenuTests
             Servidor.EjecutarEnServidor("UPDATE MX01_PERSONAL SET MX01_APEMAT=NULL WHERE MX01_ID=2")
         End Try
     End Sub
+
+    ''' <summary>Job 15: "Reparar" syncs and starts MxReparador SECUENCIA, which ends FennoFen, puts the
+    ''' server's database of the point in place and starts FennoFen again.</summary>
+    <Test>
+    Public Sub Reparar_TraeLaBaseDelServidorYReinicia()
+        Dim primero As Process = t.Iniciar("FennoFen.exe")
+        Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+        Ejecutar(t.Base, "DELETE FROM MX01_PERSONAL")
+        Menu(5)
+        Assert.IsTrue(primero.WaitForExit(120000), t.Log)
+        Dim desde As Integer = t.Log.IndexOf("Se procedera a ejecutar reparador.")
+        Assert.That(desde, [Is].GreaterThan(0), t.Log)
+        Dim limite As Date = Now.AddSeconds(120)
+        While Now < limite AndAlso Not t.Log.Substring(desde).Contains("Mensaje Display")
+            Threading.Thread.Sleep(500)
+        End While
+        StringAssert.Contains("Mensaje Display", t.Log.Substring(desde))
+        Assert.AreEqual(4, Consultar(t.Base, "SELECT * FROM MX01_PERSONAL").Rows.Count)
+    End Sub
 End Class

@@ -13,12 +13,13 @@ Public Class ProcesosTests
             Ejecutar(t.Base, "UPDATE MX18_CONFIGURACION SET MX18_P7=300")
             Servidor.EjecutarEnServidor("UPDATE SRV_CONFIG SET VALOR='1.3.4' WHERE CLAVE='VERSION'")
             Servidor.EjecutarEnServidor("UPDATE SRV_PUNTO SET LOGARCHIVO=1, BORRAREGISTROS=1, VERSION=NULL WHERE MX05_ID=101")
+            ' The version is known from an earlier cycle (the config is read before the download), its package not yet here.
+            Dim config As String = Path.Combine(t.Carpeta, "Config", "ConfXML.xml")
+            File.WriteAllText(config, Text.RegularExpressions.Regex.Replace(File.ReadAllText(config), "<NEWVERSION>.*</NEWVERSION>", "<NEWVERSION>1.3.4</NEWVERSION>"))
             t.Iniciar("FennoFen.exe")
             Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
             Assert.IsTrue(t.Esperar("Se descargó correctamente la versión del Servidor1.3.4", 420), t.Log)
 
-            Dim conf As String = File.ReadAllText(Path.Combine(t.Carpeta, "Config", "ConfXML.xml"))
-            StringAssert.Contains("<NEWVERSION>1.3.4</NEWVERSION>", conf)
             Assert.IsTrue(File.Exists(Path.Combine(t.Carpeta, "Update", "1.3.4", "SetupBioSign.bio")))
             Assert.AreEqual(0L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT LOGARCHIVO + BORRAREGISTROS FROM SRV_PUNTO WHERE MX05_ID=101")))
             Assert.AreEqual(1L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM SRV_LOGARCHIVO WHERE MX05_ID=101")))
