@@ -66,10 +66,7 @@ Public Class InicioTests
             Assert.IsTrue(t.Iniciar("RunAppBioSign.exe", "-Run").WaitForExit(60000))
             Assert.IsTrue(primero.WaitForExit(10000))
             Dim inicio As Integer = t.Log.Length
-            Dim limite As Date = Now.AddSeconds(90)
-            While Now < limite AndAlso Not t.Log.Substring(inicio).Contains("Mensaje Display")
-                Threading.Thread.Sleep(500)
-            End While
+            Assert.IsTrue(t.Esperar("Mensaje Display", 90, inicio), t.Log)
             StringAssert.Contains("Se inicio la Aplicaci", t.Log.Substring(inicio))
             Assert.IsTrue(t.Iniciar("RunAppBioSign.exe").WaitForExit(30000))
         Finally
@@ -89,10 +86,7 @@ Public Class InicioTests
             Assert.IsTrue(primero.WaitForExit(120000), t.Log)
             Dim reinicio As Integer = t.Log.IndexOf("Se Reinicio Remotamente la aplicaci")
             Assert.That(reinicio, [Is].GreaterThan(0), t.Log)
-            Dim limite As Date = Now.AddSeconds(90)
-            While Now < limite AndAlso Not t.Log.Substring(reinicio).Contains("Mensaje Display")
-                Threading.Thread.Sleep(500)
-            End While
+            Assert.IsTrue(t.Esperar("Mensaje Display", 90, reinicio), t.Log)
             StringAssert.Contains("Se inicio la Aplicaci", t.Log.Substring(reinicio))
         Finally
             Servidor.EjecutarEnServidor("UPDATE SRV_PUNTO SET FHREINICIO=NULL WHERE MX05_ID=101")

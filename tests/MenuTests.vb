@@ -90,14 +90,13 @@ Public Class MenuTests
         Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
         Ejecutar(t.Base, "DELETE FROM MX01_PERSONAL")
         Menu(5)
+        ' MxReparador SECUENCIA waits for its [DESCARGAR] link.
+        Threading.Thread.Sleep(3000)
+        ClicAlCentro(Ventana("DESCARGAR", 60))
         Assert.IsTrue(primero.WaitForExit(120000), t.Log)
         Dim desde As Integer = t.Log.IndexOf("Se procedera a ejecutar reparador.")
         Assert.That(desde, [Is].GreaterThan(0), t.Log)
-        Dim limite As Date = Now.AddSeconds(120)
-        While Now < limite AndAlso Not t.Log.Substring(desde).Contains("Mensaje Display")
-            Threading.Thread.Sleep(500)
-        End While
-        StringAssert.Contains("Mensaje Display", t.Log.Substring(desde))
+        Assert.IsTrue(t.Esperar("Mensaje Display", 120, desde), t.Log)
         Assert.AreEqual(4, Consultar(t.Base, "SELECT * FROM MX01_PERSONAL").Rows.Count)
     End Sub
 End Class

@@ -44,11 +44,11 @@ Public Class Terminal
         Return p
     End Function
 
-    ''' <summary>Waits until the log holds the text.</summary>
-    Public Function Esperar(ByVal texto As String, Optional ByVal segundos As Integer = 90) As Boolean
+    ''' <summary>Waits until the log holds the text (after a point of it, if given).</summary>
+    Public Function Esperar(ByVal texto As String, Optional ByVal segundos As Integer = 90, Optional ByVal desde As Integer = 0) As Boolean
         Dim limite As Date = Now.AddSeconds(segundos)
         While Now < limite
-            If Log.Contains(texto) Then Return True
+            If Log.Substring(Math.Min(desde, Log.Length)).Contains(texto) Then Return True
             Threading.Thread.Sleep(500)
         End While
         Return False
@@ -93,13 +93,23 @@ Public Module Pantalla
     ''' widens forms by its font (AutoScaleBaseSize), not their height. The client area is the
     ''' window's first child (xwininfo -tree: size, then position on the screen).</summary>
     Public Sub Clic(ByVal ventana As String, ByVal anchoDiseno As Integer, ByVal x As Integer, ByVal y As Integer)
-        Dim p As Process = Process.Start(New ProcessStartInfo("xwininfo", "-tree -id " & ventana) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim arbol As String = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
-        Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(arbol, "\(\)\s+(\d+)x\d+\+-?\d+\+-?\d+\s+\+(-?\d+)\+(-?\d+)")
+        Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(Xwininfo("-tree -id " & ventana), "\(\)\s+(\d+)x\d+\+-?\d+\+-?\d+\s+\+(-?\d+)\+(-?\d+)")
         Xdotool("mousemove " & (CInt(m.Groups(2).Value) + x * CInt(m.Groups(1).Value) \ anchoDiseno) & " " & (CInt(m.Groups(3).Value) + y) & " click 1")
         Threading.Thread.Sleep(300)
     End Sub
+
+    ''' <summary>Clicks the middle of a control's window (xwininfo: its place on the screen).</summary>
+    Public Sub ClicAlCentro(ByVal ventana As String)
+        Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(Xwininfo("-id " & ventana), "X:\s+(-?\d+).*?Y:\s+(-?\d+).*?Width: (\d+).*?Height: (\d+)", Text.RegularExpressions.RegexOptions.Singleline)
+        Xdotool("mousemove " & (CInt(m.Groups(1).Value) + CInt(m.Groups(3).Value) \ 2) & " " & (CInt(m.Groups(2).Value) + CInt(m.Groups(4).Value) \ 2) & " click 1")
+    End Sub
+
+    Private Function Xwininfo(ByVal argumentos As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo("xwininfo", argumentos) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim salida As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return salida
+    End Function
 
     ''' <summary>Clicks at a point of a window, then types the text and presses the keys.</summary>
     Public Sub Escribir(ByVal ventana As String, ByVal x As Integer, ByVal y As Integer, ByVal texto As String, ParamArray teclas() As String)
@@ -126,7 +136,7 @@ Public Module Usuario
             For Each id As String In Xdotool("search --onlyvisible --name """"").Split(CChar(vbLf))
                 Dim g As String = Xdotool("getwindowgeometry " & id)
                 Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(g, "Position: (-?\d+),(-?\d+).*Geometry: 24x24", Text.RegularExpressions.RegexOptions.Singleline)
-                If m.Success AndAlso CInt(m.Groups(2).Value) > 900 AndAlso CInt(m.Groups(1).Value) < menorX Then
+                If m.Success AndAlso CInt(m.Groups(2).Value) > 500 AndAlso CInt(m.Groups(1).Value) < menorX Then
                     elegido = id
                     menorX = CInt(m.Groups(1).Value)
                 End If
