@@ -189,4 +189,16 @@ Public Class MarcacionTests
         StringAssert.Contains("entrada al Turno", Mensaje(t, desde))
         Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows.Count)
     End Sub
+
+    ''' <summary>A slot already filled: an entry marked earlier, and an entry again in its window, is
+    ''' refused and kept as failed.</summary>
+    <Test, Order(15)>
+    Public Sub EntradaYaMarcada_SeRegistraComoFallido()
+        Persona(68, "100000091", -1, 180, 240, 480)
+        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9068, 68, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
+                 Now.AddMinutes(-5), Now.AddMinutes(-5), Now.AddMinutes(-1), Now.AddMinutes(180), Now.AddMinutes(240), Now.AddMinutes(480), Now)
+        StringAssert.Contains("2 marcaciones tan seguidas", MarcarYLeer("100000091"))
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX12_EVNT_FALLIDO").Rows.Count)
+        Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=68").Rows.Count)
+    End Sub
 End Class
