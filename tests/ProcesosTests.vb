@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Public Class ProcesosTests
     ''' <summary>Jobs 12 and 13: the periodic process (MX18 P7 = 300 s, the shortest interval the code
     ''' takes) uploads the log and purges when the server asks, reports the version, downloads the
-    ''' version the server publishes and shows the notice; its link runs the package's installer.</summary>
+    ''' version the server publishes and shows the notice; its link runs the package's installer and FennoFen exits.</summary>
     <Test>
     Public Sub Periodico_DescargaVersionYElAvisoLaInstala()
         Dim t As New Terminal()
@@ -16,7 +16,7 @@ Public Class ProcesosTests
             ' The version is known from an earlier cycle (the config is read before the download), its package not yet here.
             Dim config As String = Path.Combine(t.Carpeta, "Config", "ConfXML.xml")
             File.WriteAllText(config, Text.RegularExpressions.Regex.Replace(File.ReadAllText(config), "<NEWVERSION>.*</NEWVERSION>", "<NEWVERSION>1.3.4</NEWVERSION>"))
-            t.Iniciar("FennoFen.exe")
+            Dim fennoFen As Process = t.Iniciar("FennoFen.exe")
             Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
             Assert.IsTrue(t.Esperar("Se descargó correctamente la versión del Servidor1.3.4", 420), t.Log)
 
@@ -40,8 +40,27 @@ Public Class ProcesosTests
             End While
             Assert.IsTrue(File.Exists(registro), t.Log)
             StringAssert.Contains("FennoFen 1.3.4", File.ReadAllText(registro))
+            Assert.IsTrue(fennoFen.WaitForExit(30000), t.Log)
         Finally
             Servidor.EjecutarEnServidor("UPDATE SRV_CONFIG SET VALOR='1.3.3' WHERE CLAVE='VERSION'")
+            t.Detener()
+        End Try
+    End Sub
+
+    ''' <summary>The periodic process's instance check: another instance registered on the server
+    ''' (a second terminal started as this point) ends this one, after telling the server.</summary>
+    <Test>
+    Public Sub Periodico_OtraInstanciaEnElServidor_Termina()
+        Dim t As New Terminal()
+        Try
+            Ejecutar(t.Base, "UPDATE MX18_CONFIGURACION SET MX18_P7=300")
+            Dim fennoFen As Process = t.Iniciar("FennoFen.exe")
+            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            Servidor.EjecutarEnServidor("UPDATE SRV_PUNTO SET INSTANCIA=1 WHERE MX05_ID=101")
+            Assert.IsTrue(fennoFen.WaitForExit(420000), t.Log)
+            StringAssert.Contains("Se cerrara la aplicacion por no coincidir la instancia", t.Log)
+            Assert.That(Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM SRV_IDENTIFICA WHERE NOMBRE='CIERRE INSTANCIA'")), [Is].GreaterThan(0))
+        Finally
             t.Detener()
         End Try
     End Sub

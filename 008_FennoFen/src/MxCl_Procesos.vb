@@ -96,6 +96,7 @@ Public Class MxCl_Procesos
                     Wsfechas.NotificaCierreInstanciaPunto(xConfig.IDPunto, PassCliente, NumeroInstancia)
                 Catch ex As Exception
                 End Try
+                SalidaDeAplicacion = True
                 Application.Exit()
             End If
         Catch ex As Exception
@@ -401,6 +402,7 @@ Public Class MxCl_Procesos
         nuevoProcess.Start()
         nuevoProcess.Close()
         nuevoProcess = Nothing
+        SalidaDeAplicacion = True
         Application.Exit()
     End Function
 
@@ -434,6 +436,7 @@ Public Class MxCl_Procesos
                         Wsfechas.NotificaCierreInstanciaPunto(xConfig.IDPunto, PassCliente, NumeroInstancia)
                     Catch ex As Exception
                     End Try
+                    SalidaDeAplicacion = True
                     Application.Exit()
                 End If
             Catch ex As Exception

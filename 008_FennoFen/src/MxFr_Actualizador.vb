@@ -50,9 +50,9 @@ Partial Public Class MxFr_Actualizador
     End Sub
 
     Private Sub MxFr_Actualizador_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' Every close request is cancelled, so the notice can only be hidden; CerrarVentana
-        ' handlers must hide it, not close it.
-        e.Cancel = True
+        ' Every close request but the program's exit is cancelled, so the notice can only be
+        ' hidden; CerrarVentana handlers must hide it, not close it.
+        e.Cancel = Not SalidaDeAplicacion
     End Sub
 #End Region
 #Region "Propiedades de la Clase"

@@ -347,6 +347,7 @@ Partial Public Class MxFr_Display
             ObjConfXML.EscribirLog(DirLog, "Se procedera a ejecutar reparador.", 1)
             ' The application exits right after launching the repair tool.
             Lanzar_AppReparadorBD("MxReparador", "FennoFen", "SECUENCIA")
+            SalidaDeAplicacion = True
             Application.Exit()
         Else
             ObjConfXML = New MxStdBioSign.MxCL_ConfXML(FileConf)
@@ -526,7 +527,7 @@ Partial Public Class MxFr_Display
         ' stays alive behind the tray icon. During shutdown, End stops the process at once and
         ' skips any further closing logic.
         If Not SystemShutdown Then
-            If Not Salir Then
+            If Not Salir And Not SalidaDeAplicacion Then
                 e.Cancel = True
                 pAutentia = Nothing
             End If

@@ -606,7 +606,7 @@ Partial Public Class MxFr_Display2
         ' Closing is cancelled unless Salir was set by an exit menu or Windows is ending the
         ' session, so the form cannot be closed by other means.
         If SystemShutdown = False Then
-            If Salir = False Then
+            If Salir = False And SalidaDeAplicacion = False Then
                 e.Cancel = True
                 pAutentia = Nothing
             End If

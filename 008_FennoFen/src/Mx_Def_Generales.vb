@@ -62,6 +62,10 @@ Module Mx_Def_Generales
     Public FechaHoraServer As Boolean
     Public FechaHoraReinicio As Date
     Public ValidaFechaHoraReinicio As Boolean = False
+    ' True when the program ends through Application.Exit. Mono raises the forms' Closing event
+    ' for Application.Exit, which Windows does not; the Closing handlers that keep their form
+    ' open let this close through, as it goes on Windows.
+    Public SalidaDeAplicacion As Boolean = False
     Public TamañoBD As Double = 0
     Public LeyendoHuellas As Boolean = False
 
@@ -246,6 +250,7 @@ Module Mx_Def_Generales
                 XMLConf.EscribirLog(DirLog, "No se Reinicio Aplicación", 1)
                 ' If the uptime restart cannot launch the new instance, the application closes
                 ' anyway.
+                SalidaDeAplicacion = True
                 Application.Exit()
             End Try
         Else
