@@ -5,18 +5,8 @@ Imports NUnit.Framework
 ''' (stubs/Impresoras, set up by .ci/run: SEWOO_TICKET and Termica in /var/spool/biosign).</summary>
 <TestFixture>
 Public Class ImpresionTests
+    Inherits PruebaConTerminal
     Private Const Carpeta As String = "/var/spool/biosign"
-    Private t As Terminal
-
-    <SetUp>
-    Public Sub Iniciar()
-        t = New Terminal()
-    End Sub
-
-    <TearDown>
-    Public Sub Detener()
-        t.Detener()
-    End Sub
 
     Private Function Ticket(ByVal cola As String, ByVal desde As Long) As String
         Dim archivo As String = Path.Combine(Carpeta, cola & ".txt")

@@ -3,18 +3,12 @@ Imports NUnit.Framework
 ''' <summary>Jobs 3 to 6: identify and mark from the tray icon, each on a terminal of its own.</summary>
 <TestFixture>
 Public Class MarcacionTests
-    Private t As Terminal
+    Inherits PruebaConTerminal
 
     <SetUp>
     Public Sub Iniciar()
-        t = New Terminal()
         t.Iniciar("FennoFen.exe")
         Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
-    End Sub
-
-    <TearDown>
-    Public Sub Detener()
-        t.Detener()
     End Sub
 
     Private Function MarcarYLeer(ByVal rut As String, Optional ByVal clave As String = Nothing) As String

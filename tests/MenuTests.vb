@@ -4,18 +4,7 @@ Imports NUnit.Framework
 ''' <summary>The display's tray menu, as a user opens it, on a terminal of its own per test.</summary>
 <TestFixture>
 Public Class MenuTests
-    Private t As Terminal
-
-    <SetUp>
-    Public Sub Iniciar()
-        t = New Terminal()
-    End Sub
-
-    <TearDown>
-    Public Sub Detener()
-        t.Detener()
-    End Sub
-
+    Inherits PruebaConTerminal
     ''' <summary>Job 9: "Marcaciones Diarias" shows today's marks; its export writes them to Reportes\reporte_diario_*.xls.</summary>
     <Test>
     Public Sub MarcacionesDiarias_ExportaLasMarcasDeHoy()

@@ -68,6 +68,21 @@ Public Class Terminal
     End Sub
 End Class
 
+''' <summary>Tests that take a terminal of their own each, stopped after the test.</summary>
+Public MustInherit Class PruebaConTerminal
+    Protected t As Terminal
+
+    <SetUp>
+    Public Sub NuevaTerminal()
+        t = New Terminal()
+    End Sub
+
+    <TearDown>
+    Public Sub Detener()
+        t.Detener()
+    End Sub
+End Class
+
 ''' <summary>What a user does on the screen: xdotool on the test's X display.</summary>
 Public Module Pantalla
     Public Function Xdotool(ByVal argumentos As String) As String
