@@ -14,17 +14,12 @@ Public Class Display2Tests
         Dim bandeja As Process = Process.Start("trayer")
         Dim t As New Terminal()
         Try
-            t.Iniciar("FennoFen.exe")
-            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            t.IniciarFennoFen()
             Turno(t, 1, -1, 180, 240, 480)
             Dim desde As Integer = t.Log.Length
             Marcar(t, "111111111")
             StringAssert.Contains("entrada al Turno", Mensaje(t, desde))
-            Dim limite As Date = Now.AddSeconds(20)
-            While IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)) AndAlso Now < limite
-                Threading.Thread.Sleep(500)
-            End While
-            Assert.IsFalse(IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)))
+            Assert.IsTrue(Hasta(Function() Not IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)), 20))
         Finally
             t.Detener()
             bandeja.Kill()

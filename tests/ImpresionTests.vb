@@ -10,10 +10,7 @@ Public Class ImpresionTests
 
     Private Function Ticket(ByVal cola As String, ByVal desde As Long) As String
         Dim archivo As String = Path.Combine(Carpeta, cola & ".txt")
-        Dim limite As Date = Now.AddSeconds(30)
-        While Now < limite AndAlso Largo(archivo) <= desde
-            Threading.Thread.Sleep(500)
-        End While
+        Hasta(Function() Largo(archivo) > desde, 30)
         Dim datos() As Byte = File.ReadAllBytes(archivo)
         Return Text.Encoding.UTF8.GetString(datos, CInt(desde), datos.Length - CInt(desde))
     End Function
@@ -25,8 +22,7 @@ Public Class ImpresionTests
     ''' <summary>Job 8: the Tickets form lists the installed printers and saves the chosen one.</summary>
     <Test>
     Public Sub Tickets_GrabaLaImpresoraElegida()
-        t.Iniciar("FennoFen.exe")
-        Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+        t.IniciarFennoFen()
         Menu(3)
         Dim v As String = Ventana("Impresion de Tickets", 30)
         Threading.Thread.Sleep(1000)
@@ -45,8 +41,7 @@ Public Class ImpresionTests
     Public Sub Marca_ImprimeSuTicket(ByVal cola As String)
         Dim config As String = Path.Combine(t.Carpeta, "Config", "ConfXML.xml")
         File.WriteAllText(config, File.ReadAllText(config).Replace("<IMPRESORA></IMPRESORA>", "<IMPRESORA>" & cola & "</IMPRESORA>"))
-        t.Iniciar("FennoFen.exe")
-        Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+        t.IniciarFennoFen()
         Turno(t, 1, -1, 180, 240, 480)
         Dim desde As Long = Largo(Path.Combine(Carpeta, cola & ".txt"))
         Marcar(t, "111111111")

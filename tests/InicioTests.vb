@@ -23,8 +23,7 @@ Public Class InicioTests
             File.WriteAllText(conf, "<CONFIGURACION><HTTP1></HTTP1></CONFIGURACION>")
             Servidor.EjecutarEnServidor("UPDATE SRV_PUNTO SET BORRADOBD=1 WHERE MX05_ID=101")
 
-            t.Iniciar("FennoFen.exe")
-            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            t.IniciarFennoFen()
 
             StringAssert.Contains("<HTTP1>" & Servidor.Host & "</HTTP1>", File.ReadAllText(conf))
             Assert.AreEqual(0L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT BORRADOBD FROM SRV_PUNTO WHERE MX05_ID=101")))
@@ -47,8 +46,7 @@ Public Class InicioTests
     Public Sub Inicio_SegundaCopiaTermina()
         Dim t As New Terminal()
         Try
-            t.Iniciar("FennoFen.exe")
-            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            t.IniciarFennoFen()
             Assert.IsTrue(t.Iniciar("FennoFen.exe").WaitForExit(60000))
             StringAssert.Contains("No se pudo validar proceso unico", t.Log)
         Finally
@@ -61,8 +59,7 @@ Public Class InicioTests
     Public Sub RunAppBioSign_ReiniciaFennoFen()
         Dim t As New Terminal()
         Try
-            Dim primero As Process = t.Iniciar("FennoFen.exe")
-            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            Dim primero As Process = t.IniciarFennoFen()
             Assert.IsTrue(t.Iniciar("RunAppBioSign.exe", "-Run").WaitForExit(60000))
             Assert.IsTrue(primero.WaitForExit(10000))
             Dim inicio As Integer = t.Log.Length
@@ -81,8 +78,7 @@ Public Class InicioTests
         Dim t As New Terminal()
         Servidor.EjecutarEnServidor("UPDATE SRV_PUNTO SET FHREINICIO=@p0 WHERE MX05_ID=101", Now.AddSeconds(50).ToString("yyyy-MM-dd HH:mm:ss"))
         Try
-            Dim primero As Process = t.Iniciar("FennoFen.exe")
-            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            Dim primero As Process = t.IniciarFennoFen()
             Assert.IsTrue(primero.WaitForExit(120000), t.Log)
             Dim reinicio As Integer = t.Log.IndexOf("Se Reinicio Remotamente la aplicaci")
             Assert.That(reinicio, [Is].GreaterThan(0), t.Log)

@@ -7,8 +7,7 @@ Public Class MarcacionTests
 
     <SetUp>
     Public Sub Iniciar()
-        t.Iniciar("FennoFen.exe")
-        Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+        t.IniciarFennoFen()
     End Sub
 
     Private Function MarcarYLeer(ByVal rut As String, Optional ByVal clave As String = Nothing) As String
@@ -32,10 +31,7 @@ Public Class MarcacionTests
         Assert.IsFalse(IsDBNull(fila("MX13_FH1")))
         Assert.AreEqual(101, CInt(fila("MX05_ID")))
         ' The mark goes up at once: a server id is reserved and the row is stored there.
-        Dim limite As Date = Now.AddSeconds(20)
-        While IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)) AndAlso Now < limite
-            Threading.Thread.Sleep(500)
-        End While
+        Hasta(Function() Not IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)), 20)
         Dim idServidor As Object = Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)
         Assert.AreEqual(1L, Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM MX13_REG_EVENTO WHERE MX13_ID=" & idServidor.ToString() & " AND MX01_ID=1")))
     End Sub

@@ -11,17 +11,13 @@ Public Class MenuTests
         Dim entrada As Date = Today.AddHours(8).AddMinutes(5)
         Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX01_ID, MX04_IDTURNO, MX07_IDSUCURSAL, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 1, 10, ?, ?, ?, 101, ?)",
                  entrada, entrada, Today.AddHours(8), Now)
-        t.Iniciar("FennoFen.exe")
-        Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+        t.IniciarFennoFen()
         Menu(1)
         Dim v As String = Ventana("Marcaciones Diarias", 30)
         Threading.Thread.Sleep(2000)
         Clic(v, 994, 932, 32)
         Dim reportes As String = Path.Combine(t.Carpeta, "Reportes")
-        Dim limite As Date = Now.AddSeconds(30)
-        While Now < limite AndAlso Not (Directory.Exists(reportes) AndAlso Directory.GetFiles(reportes, "reporte_diario_*.xls").Length > 0)
-            Threading.Thread.Sleep(500)
-        End While
+        Hasta(Function() Directory.Exists(reportes) AndAlso Directory.GetFiles(reportes, "reporte_diario_*.xls").Length > 0, 30)
         Dim libro As String = File.ReadAllText(Directory.GetFiles(reportes, "reporte_diario_*.xls")(0))
         For Each valor As String In {"Perez Soto,Ana", "111111111", "DIURNO", ">08:00<", ">08:05<"}
             StringAssert.Contains(valor, libro)
@@ -32,8 +28,7 @@ Public Class MenuTests
     ''' server and writes it to Log\LogIdentificador.txt.</summary>
     <Test>
     Public Sub Verificacion_InformaAlServidorYRegistra()
-        t.Iniciar("FennoFen.exe")
-        Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+        t.IniciarFennoFen()
         Menu(4)
         Dim v As String = Ventana("Verificador de Identidad", 30)
         Threading.Thread.Sleep(1000)
@@ -41,10 +36,7 @@ Public Class MenuTests
         Xdotool("type --delay 50 111111111")
         Clic(v, 352, 100, 150)
         Dim registro As String = Path.Combine(t.Carpeta, "Log", "LogIdentificador.txt")
-        Dim limite As Date = Now.AddSeconds(30)
-        While Now < limite AndAlso Not (File.Exists(registro) AndAlso File.ReadAllText(registro).Contains("Es Valido"))
-            Threading.Thread.Sleep(500)
-        End While
+        Hasta(Function() File.Exists(registro) AndAlso File.ReadAllText(registro).Contains("Es Valido"), 30)
         Dim lineas As String = File.ReadAllText(registro)
         StringAssert.Contains("Persona Sincronizada con base Exitosamente", lineas)
         StringAssert.Contains("Rut: 111111111", lineas)
@@ -55,15 +47,11 @@ Public Class MenuTests
     ''' <summary>Job 11: "Forzar Sincronización" brings a change made on the server down at once.</summary>
     <Test>
     Public Sub ForzarSincronizacion_BajaUnCambioDelServidor()
-        t.Iniciar("FennoFen.exe")
-        Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+        t.IniciarFennoFen()
         Servidor.EjecutarEnServidor("UPDATE MX01_PERSONAL SET MX01_APEMAT='Forzado', FECHAACTUALIZACION=@p0 WHERE MX01_ID=2", Now.AddMinutes(1))
         Try
             Menu(2)
-            Dim limite As Date = Now.AddSeconds(60)
-            While Now < limite AndAlso Not "Forzado".Equals(Consultar(t.Base, "SELECT MX01_APEMAT FROM MX01_PERSONAL WHERE MX01_ID=2").Rows(0)(0))
-                Threading.Thread.Sleep(1000)
-            End While
+            Hasta(Function() "Forzado".Equals(Consultar(t.Base, "SELECT MX01_APEMAT FROM MX01_PERSONAL WHERE MX01_ID=2").Rows(0)(0)), 60)
             Assert.AreEqual("Forzado", Consultar(t.Base, "SELECT MX01_APEMAT FROM MX01_PERSONAL WHERE MX01_ID=2").Rows(0)(0))
             StringAssert.Contains("<SHOWDIALOGSYNC>0</SHOWDIALOGSYNC>", File.ReadAllText(Path.Combine(t.Carpeta, "Config", "ConfXML.xml")))
         Finally
@@ -75,8 +63,7 @@ Public Class MenuTests
     ''' server's database of the point in place and starts FennoFen again.</summary>
     <Test>
     Public Sub Reparar_TraeLaBaseDelServidorYReinicia()
-        Dim primero As Process = t.Iniciar("FennoFen.exe")
-        Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+        Dim primero As Process = t.IniciarFennoFen()
         Ejecutar(t.Base, "DELETE FROM MX01_PERSONAL")
         Menu(5)
         ' MxReparador SECUENCIA waits for its [DESCARGAR] link.

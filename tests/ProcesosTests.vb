@@ -16,8 +16,7 @@ Public Class ProcesosTests
             ' The version is known from an earlier cycle (the config is read before the download), its package not yet here.
             Dim config As String = Path.Combine(t.Carpeta, "Config", "ConfXML.xml")
             File.WriteAllText(config, Text.RegularExpressions.Regex.Replace(File.ReadAllText(config), "<NEWVERSION>.*</NEWVERSION>", "<NEWVERSION>1.3.4</NEWVERSION>"))
-            Dim fennoFen As Process = t.Iniciar("FennoFen.exe")
-            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            Dim fennoFen As Process = t.IniciarFennoFen()
             Assert.IsTrue(t.Esperar("Se descargó correctamente la versión del Servidor1.3.4", 420), t.Log)
 
             Assert.IsTrue(File.Exists(Path.Combine(t.Carpeta, "Update", "1.3.4", "SetupBioSign.bio")))
@@ -27,18 +26,13 @@ Public Class ProcesosTests
 
             ' The notice's link, in the notice at the bottom right.
             Dim aviso As String = ""
-            Dim limite As Date = Now.AddSeconds(30)
-            While aviso = "" AndAlso Now < limite
-                aviso = Xdotool("search --onlyvisible --name ""^Actualizador$""").Split(CChar(vbLf))(0)
-                Threading.Thread.Sleep(500)
-            End While
+            Hasta(Function()
+                      aviso = Xdotool("search --onlyvisible --name ""^Actualizador$""").Split(CChar(vbLf))(0)
+                      Return aviso <> ""
+                  End Function)
             Clic(aviso, 152, 72, 92)
             Dim registro As String = Path.Combine(t.Carpeta, "Update", "1.3.4", "InstallClienteBioSign.log")
-            limite = Now.AddSeconds(60)
-            While Now < limite AndAlso Not File.Exists(registro)
-                Threading.Thread.Sleep(500)
-            End While
-            Assert.IsTrue(File.Exists(registro), t.Log)
+            Assert.IsTrue(Hasta(Function() File.Exists(registro), 60), t.Log)
             StringAssert.Contains("FennoFen 1.3.4", File.ReadAllText(registro))
             Assert.IsTrue(fennoFen.WaitForExit(30000), t.Log)
         Finally
@@ -54,8 +48,7 @@ Public Class ProcesosTests
         Dim t As New Terminal()
         Try
             Ejecutar(t.Base, "UPDATE MX18_CONFIGURACION SET MX18_P7=300")
-            Dim fennoFen As Process = t.Iniciar("FennoFen.exe")
-            Assert.IsTrue(t.Esperar("Mensaje Display"), t.Log)
+            Dim fennoFen As Process = t.IniciarFennoFen()
             Servidor.EjecutarEnServidor("UPDATE SRV_PUNTO SET INSTANCIA=1 WHERE MX05_ID=101")
             Assert.IsTrue(fennoFen.WaitForExit(420000), t.Log)
             StringAssert.Contains("Se cerrara la aplicacion por no coincidir la instancia", t.Log)

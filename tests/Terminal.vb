@@ -46,12 +46,14 @@ Public Class Terminal
 
     ''' <summary>Waits until the log holds the text (after a point of it, if given).</summary>
     Public Function Esperar(ByVal texto As String, Optional ByVal segundos As Integer = 90, Optional ByVal desde As Integer = 0) As Boolean
-        Dim limite As Date = Now.AddSeconds(segundos)
-        While Now < limite
-            If Log.Substring(Math.Min(desde, Log.Length)).Contains(texto) Then Return True
-            Threading.Thread.Sleep(500)
-        End While
-        Return False
+        Return Hasta(Function() Log.Substring(Math.Min(desde, Log.Length)).Contains(texto), segundos)
+    End Function
+
+    ''' <summary>Starts FennoFen and waits until its display is up.</summary>
+    Public Function IniciarFennoFen() As Process
+        Dim p As Process = Iniciar("FennoFen.exe")
+        Assert.IsTrue(Esperar("Mensaje Display"), Log)
+        Return p
     End Function
 
     Public Sub Detener()
@@ -85,6 +87,16 @@ End Class
 
 ''' <summary>What a user does on the screen: xdotool on the test's X display.</summary>
 Public Module Pantalla
+    ''' <summary>Waits until the condition holds, at most that many seconds; says whether it did.</summary>
+    Public Function Hasta(ByVal condicion As Func(Of Boolean), Optional ByVal segundos As Integer = 30) As Boolean
+        Dim limite As Date = Now.AddSeconds(segundos)
+        While Not condicion()
+            If Now >= limite Then Return False
+            Threading.Thread.Sleep(500)
+        End While
+        Return True
+    End Function
+
     Public Function Xdotool(ByVal argumentos As String) As String
         Dim p As Process = Process.Start(New ProcessStartInfo("xdotool", argumentos) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim salida As String = p.StandardOutput.ReadToEnd()
@@ -168,10 +180,7 @@ Public Module Usuario
     Public Sub Marcar(ByVal t As Terminal, ByVal rut As String, Optional ByVal clave As String = Nothing)
         ' The display takes the next person once it has hidden itself after the last mark
         ' (after 7 s, or 90 s of inactivity once a mark has kept it active).
-        Dim limite As Date = Now.AddSeconds(120)
-        While Now < limite AndAlso Not t.Log.TrimEnd().EndsWith("cargando display de marcación.")
-            Threading.Thread.Sleep(500)
-        End While
+        Hasta(Function() t.Log.TrimEnd().EndsWith("cargando display de marcación."), 120)
         ' A click that comes while the display is still busy is lost: the user clicks again.
         Dim v As String = Nothing
         For intento As Integer = 1 To 4
