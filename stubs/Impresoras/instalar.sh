@@ -6,8 +6,11 @@ set -e
 carpeta=$1; shift
 install -m 700 "$(dirname "$0")/archivo" /usr/lib/cups/backend/archivo
 mkdir -p "$carpeta"
-pgrep -x cupsd >/dev/null || cupsd
-for i in 1 2 3 4 5 6 7 8 9 10; do lpstat -r | grep -qx "scheduler is running" && break; sleep 1; done
-for cola in "$@"; do
-  lpadmin -p "$cola" -E -v "archivo:$carpeta/$cola.txt" -m raw 2>/dev/null
+colas() { for cola in "$@"; do lpadmin -p "$cola" -E -v "archivo:$carpeta/$cola.txt" -m raw 2>/dev/null || return 1; done; }
+# Starts cupsd when none runs (one that is still ending is waited for).
+for i in 1 2 3 4 5 6 7 8 9 10 11 12 13 14 15; do
+  colas "$@" && exit 0
+  pgrep -x cupsd >/dev/null || cupsd
+  sleep 1
 done
+exit 1
