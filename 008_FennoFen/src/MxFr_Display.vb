@@ -50,6 +50,11 @@ Partial Public Class MxFr_Display
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            ' Mono's NotifyIcon(container) does not join the container: the tray icons are disposed
+            ' here, as one left visible to its finalizer at exit can hang the program.
+            For Each icono As NotifyIcon In New NotifyIcon() {ni_Ok, ni_Error, ni_Licencia, ni_conexion, Ico_Actualizacion, Ico_Sincro}
+                icono.Dispose()
+            Next
         End If
         MyBase.Dispose(disposing)
     End Sub

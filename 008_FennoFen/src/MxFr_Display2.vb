@@ -195,6 +195,11 @@ Partial Public Class MxFr_Display2
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            ' Mono's NotifyIcon(container) does not join the container: the tray icons are disposed
+            ' here, as one left visible to its finalizer at exit can hang the program.
+            For Each icono As NotifyIcon In New NotifyIcon() {ni_Ok, ni_Error, ni_Licencia, ni_conexion, Ico_Actualizacion, Ico_Sincro}
+                icono.Dispose()
+            Next
         End If
         ' The base call must always run so the form releases its window handle.
         MyBase.Dispose(disposing)
