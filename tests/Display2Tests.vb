@@ -11,7 +11,7 @@ Public Class Display2Tests
         Dim xvfb As Process = Process.Start("Xvfb", pantalla & " -screen 0 800x600x24")
         Threading.Thread.Sleep(2000)
         Environment.SetEnvironmentVariable("DISPLAY", pantalla)
-        Dim bandeja As Process = Process.Start("trayer")
+        Process.Start("sh", IO.Path.Combine(RaizRepositorio, ".ci", "bandeja.sh")).WaitForExit()
         Dim t As New Terminal()
         Try
             t.IniciarFennoFen()
@@ -22,7 +22,6 @@ Public Class Display2Tests
             Assert.IsTrue(Hasta(Function() Not IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)), 20))
         Finally
             t.Detener()
-            bandeja.Kill()
             xvfb.Kill()
             Environment.SetEnvironmentVariable("DISPLAY", anterior)
         End Try

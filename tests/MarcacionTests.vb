@@ -191,4 +191,25 @@ Public Class MarcacionTests
         Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX12_EVNT_FALLIDO").Rows.Count)
         Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=68").Rows.Count)
     End Sub
+
+    ''' <summary>A day at one running terminal: every use of its tray icon (marks of several people, a
+    ''' wrong RUT, a key, a blocked person, verification from the menu): each of eight uses opens its window.</summary>
+    <Test, Order(16)>
+    Public Sub UnDiaDeUso_CadaUsoDeLaBandejaAbreSuVentana()
+        For Each id As Integer In {1, 2, 3, 4}
+            Turno(t, id, -1, 180, 240, 480)
+        Next
+        StringAssert.Contains("entrada al Turno", MarcarYLeer("111111111"))
+        Marcar(t, "100000075")
+        Ventana("Persona no reconocida en la base BioSign", 20)
+        Xdotool("mousemove --window " & Ventana("Validacion de Rut") & " 212 150 click 1")
+        StringAssert.Contains("entrada al Turno", MarcarYLeer("123456785", "1234"))
+        MarcarYLeer("100000040")
+        StringAssert.Contains("Registrado correctamente", MarcarYLeer("10000013K"))
+        Menu(4)
+        Clic(Ventana("Verificador de Identidad", 30), 352, 220, 150)
+        StringAssert.Contains("tan seguidas", MarcarYLeer("111111111"))
+        StringAssert.Contains("tan seguidas", MarcarYLeer("123456785", "1234"))
+        Assert.AreEqual(3, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO").Rows.Count)
+    End Sub
 End Class
