@@ -23,6 +23,16 @@ Public Class MarcacionTests
         Turno(t, id, minutos)
     End Sub
 
+    Private Sub MarcarConClaveDesdeElMenu()
+        Menu(8)
+        Dim v As String = Ventana("con Clave ::", 30)
+        Clic(v, 304, 144, 67)
+        Xdotool("type --delay 50 123456785")
+        Clic(v, 304, 144, 103)
+        Xdotool("type --delay 50 1234")
+        Clic(v, 304, 92, 150)
+    End Sub
+
     <Test, Order(2)>
     Public Sub Entrada_DentroDeLaVentana_SeRegistraYSubeAlServidor()
         Turno(t, 1, -1, 180, 240, 480)
@@ -169,15 +179,25 @@ Public Class MarcacionTests
     Public Sub MarcacionConClave_DesdeElMenu()
         Turno(t, 2, -1, 180, 240, 480)
         Dim desde As Integer = t.Log.Length
-        Menu(8)
-        Dim v As String = Ventana("con Clave ::", 30)
-        Clic(v, 304, 144, 67)
-        Xdotool("type --delay 50 123456785")
-        Clic(v, 304, 144, 103)
-        Xdotool("type --delay 50 1234")
-        Clic(v, 304, 92, 150)
+        MarcarConClaveDesdeElMenu()
         StringAssert.Contains("entrada al Turno", Mensaje(t, desde))
         Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows.Count)
+    End Sub
+
+    ''' <summary>Key marking for a mark that needs a button: after his entry, Luis's buttons stay up
+    ''' for the key mode's 8 s, and key 2 records his lunch out.</summary>
+    <Test, Order(17)>
+    Public Sub MarcacionConClave_LaTecla2RegistraLaSalidaAColacion()
+        Turno(t, 2, -600, 200, 300, 600)
+        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9002, 2, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
+                 Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(200), Now.AddMinutes(300), Now.AddMinutes(600), Now)
+        Dim desde As Integer = t.Log.Length
+        MarcarConClaveDesdeElMenu()
+        Threading.Thread.Sleep(3000)
+        Xdotool("mousemove --window " & Ventana("Display de Marcacion") & " 300 100")
+        Xdotool("key 2")
+        StringAssert.Contains("Salida a Colación", Mensaje(t, desde))
+        Assert.IsFalse(IsDBNull(Consultar(t.Base, "SELECT MX13_FH2 FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows(0)(0)))
     End Sub
 
     ''' <summary>A slot already filled: an entry marked earlier, and an entry again in its window, is

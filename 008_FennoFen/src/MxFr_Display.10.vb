@@ -702,6 +702,7 @@ Partial Public Class MxFr_Display
                 If IsNothing(timer_Activacion) Then
                     timer_Activacion = New Timers.Timer(1000) With {.SynchronizingObject = Me}
                 End If
+                Fecha_Activacion = FechaHoraReal()
 
                 'Cargar Form con datos del bloque de inicio.
                 Bloque_Inicial(cnx_SQL, Me.FlagMarcaRut, obx_FrmMarcacion.Id_Persona)

@@ -832,6 +832,7 @@ Partial Public Class MxFr_Display2
                 If IsNothing(timer_Activacion) Then
                     timer_Activacion = New System.Timers.Timer(1000) With {.SynchronizingObject = Me}
                 End If
+                Fecha_Activacion = FechaHoraReal()
                 ' The same connection is passed to Bloque_Inicial, so it is disposed only after
                 ' this call returns.
                 Call Bloque_Inicial(CnBase, FlagMarcaRut, obx_FrmMarcacion.Id_Persona)
