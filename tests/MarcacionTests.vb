@@ -200,6 +200,25 @@ Public Class MarcacionTests
         Assert.IsFalse(IsDBNull(Consultar(t.Base, "SELECT MX13_FH2 FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows(0)(0)))
     End Sub
 
+    ''' <summary>"Acerca de" closed with a key, then a mark that needs a button: key 2 records Luis's lunch out.</summary>
+    <Test, Order(18)>
+    Public Sub AcercaDe_CerradoConUnaTecla_LaTecla2RegistraLaSalidaAColacion()
+        Turno(t, 2, -600, 200, 300, 600)
+        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9002, 2, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
+                 Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(200), Now.AddMinutes(300), Now.AddMinutes(600), Now)
+        Menu(6)
+        Xdotool("mousemove --window " & Ventana("Acerca De", 30) & " 300 100")
+        Threading.Thread.Sleep(1000)
+        Xdotool("key a")
+        Dim desde As Integer = t.Log.Length
+        Marcar(t, "123456785", "1234")
+        Threading.Thread.Sleep(3000)
+        Xdotool("mousemove --window " & Ventana("Display de Marcacion") & " 300 100")
+        Xdotool("key 2")
+        StringAssert.Contains("Salida a Colación", Mensaje(t, desde))
+        Assert.IsFalse(IsDBNull(Consultar(t.Base, "SELECT MX13_FH2 FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows(0)(0)))
+    End Sub
+
     ''' <summary>A slot already filled: an entry marked earlier, and an entry again in its window, is
     ''' refused and kept as failed.</summary>
     <Test, Order(15)>

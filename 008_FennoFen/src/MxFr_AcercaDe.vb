@@ -54,11 +54,12 @@ Public Class MxFr_AcercaDe
 
 #Region "Evento Presionar Teclas"
     ''' <summary>
-    ''' Any key press hides the window without closing it; the form instance stays alive and can be
-    ''' shown again.
+    ''' Any key press hides the window and ends its ShowDialog, as hiding a modal form does on
+    ''' Windows; under Mono only a DialogResult lets the forms the dialog disabled be enabled again.
     ''' </summary>
     Private Sub MxFr_AcercaDe_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
         Call Apagate()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
 #End Region
