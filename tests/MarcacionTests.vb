@@ -184,39 +184,38 @@ Public Class MarcacionTests
         Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows.Count)
     End Sub
 
-    ''' <summary>Key marking for a mark that needs a button: after his entry, Luis's buttons stay up
-    ''' for the key mode's 8 s, and key 2 records his lunch out.</summary>
-    <Test, Order(17)>
-    Public Sub MarcacionConClave_LaTecla2RegistraLaSalidaAColacion()
+    ''' <summary>Luis, with his entry and a shift whose windows are all away from now, marks as the
+    ''' given way; key 2 on his display records his lunch out, here and on the server.</summary>
+    Private Sub LaTecla2RegistraLaSalidaAColacion(ByVal marcarLuis As Action)
         Turno(t, 2, -600, 200, 300, 600)
         Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9002, 2, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
                  Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(200), Now.AddMinutes(300), Now.AddMinutes(600), Now)
         Dim desde As Integer = t.Log.Length
-        MarcarConClaveDesdeElMenu()
+        marcarLuis()
         Threading.Thread.Sleep(3000)
         Xdotool("mousemove --window " & Ventana("Display de Marcacion") & " 300 100")
         Xdotool("key 2")
         StringAssert.Contains("Salida a Colación", Mensaje(t, desde))
         Assert.IsFalse(IsDBNull(Consultar(t.Base, "SELECT MX13_FH2 FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows(0)(0)))
+        Assert.IsTrue(Hasta(Function() Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM MX13_REG_EVENTO WHERE MX01_ID=2 AND MX13_FH2 IS NOT NULL")) = 1, 20))
     End Sub
 
-    ''' <summary>"Acerca de" closed with a key, then a mark that needs a button: key 2 records Luis's lunch out.</summary>
+    ''' <summary>Key marking for a mark that needs a button: Luis's buttons stay up for the key
+    ''' mode's 8 s, and key 2 records his lunch out.</summary>
+    <Test, Order(17)>
+    Public Sub MarcacionConClave_LaTecla2RegistraLaSalidaAColacion()
+        LaTecla2RegistraLaSalidaAColacion(AddressOf MarcarConClaveDesdeElMenu)
+    End Sub
+
+    ''' <summary>"Acerca de" closed with a key, as its box has it: the display takes keys again, and
+    ''' key 2 records Luis's lunch out.</summary>
     <Test, Order(18)>
     Public Sub AcercaDe_CerradoConUnaTecla_LaTecla2RegistraLaSalidaAColacion()
-        Turno(t, 2, -600, 200, 300, 600)
-        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9002, 2, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
-                 Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(200), Now.AddMinutes(300), Now.AddMinutes(600), Now)
         Menu(6)
         Xdotool("mousemove --window " & Ventana("Acerca De", 30) & " 300 100")
         Threading.Thread.Sleep(1000)
         Xdotool("key a")
-        Dim desde As Integer = t.Log.Length
-        Marcar(t, "123456785", "1234")
-        Threading.Thread.Sleep(3000)
-        Xdotool("mousemove --window " & Ventana("Display de Marcacion") & " 300 100")
-        Xdotool("key 2")
-        StringAssert.Contains("Salida a Colación", Mensaje(t, desde))
-        Assert.IsFalse(IsDBNull(Consultar(t.Base, "SELECT MX13_FH2 FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows(0)(0)))
+        LaTecla2RegistraLaSalidaAColacion(Sub() Marcar(t, "123456785", "1234"))
     End Sub
 
     ''' <summary>A slot already filled: an entry marked earlier, and an entry again in its window, is
