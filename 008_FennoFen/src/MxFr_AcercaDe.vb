@@ -54,11 +54,10 @@ Public Class MxFr_AcercaDe
 
 #Region "Evento Presionar Teclas"
     ''' <summary>
-    ''' Any key press hides the window and ends its ShowDialog, as hiding a modal form does on
-    ''' Windows; under Mono only a DialogResult lets the forms the dialog disabled be enabled again.
+    ''' Any key press ends the dialog; its Closing handler hides the window. Under Mono only a
+    ''' DialogResult lets ShowDialog enable the forms it disabled again (hiding is not enough).
     ''' </summary>
     Private Sub MxFr_AcercaDe_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
-        Call Apagate()
         Me.DialogResult = DialogResult.Cancel
     End Sub
 
