@@ -187,9 +187,7 @@ Public Class MarcacionTests
     ''' <summary>Luis, with his entry and a shift whose windows are all away from now, marks as the
     ''' given way; key 2 on his display records his lunch out, here and on the server.</summary>
     Private Sub LaTecla2RegistraLaSalidaAColacion(ByVal marcarLuis As Action)
-        Turno(t, 2, -600, 200, 300, 600)
-        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9002, 2, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
-                 Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(200), Now.AddMinutes(300), Now.AddMinutes(600), Now)
+        EntradaConBotones(2)
         Dim desde As Integer = t.Log.Length
         marcarLuis()
         Threading.Thread.Sleep(3000)
@@ -198,6 +196,13 @@ Public Class MarcacionTests
         StringAssert.Contains("Salida a Colación", Mensaje(t, desde))
         Assert.IsFalse(IsDBNull(Consultar(t.Base, "SELECT MX13_FH2 FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows(0)(0)))
         Assert.IsTrue(Hasta(Function() Convert.ToInt64(Servidor.ConsultarServidor("SELECT COUNT(*) FROM MX13_REG_EVENTO WHERE MX01_ID=2 AND MX13_FH2 IS NOT NULL")) = 1, 20))
+    End Sub
+
+    ''' <summary>The person's entry, and a shift whose windows are all away from now: the next mark needs a button.</summary>
+    Private Sub EntradaConBotones(ByVal id As Integer)
+        Turno(t, id, -600, 200, 300, 600)
+        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, ?, ?, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
+                 9000 + id, id, Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(-600), Now.AddMinutes(200), Now.AddMinutes(300), Now.AddMinutes(600), Now)
     End Sub
 
     ''' <summary>Key marking for a mark that needs a button: Luis's buttons stay up for the key
@@ -216,6 +221,20 @@ Public Class MarcacionTests
         Threading.Thread.Sleep(1000)
         Xdotool("key a")
         LaTecla2RegistraLaSalidaAColacion(Sub() Marcar(t, "123456785", "1234"))
+    End Sub
+
+    ''' <summary>Ana marks her lunch out by a mouse click on its button, which keeps the focus: the
+    ''' next person's key 2 still reaches the display.</summary>
+    <Test, Order(19)>
+    Public Sub TrasUnaMarcaConClic_LaTecla2RegistraLaSalidaAColacion()
+        EntradaConBotones(1)
+        LaTecla2RegistraLaSalidaAColacion(Sub()
+                                              Marcar(t, "111111111")
+                                              Threading.Thread.Sleep(3000)
+                                              Clic(Ventana("Display de Marcacion"), 800, 309, 381)
+                                              Assert.IsTrue(Hasta(Function() Not IsDBNull(Consultar(t.Base, "SELECT MX13_FH2 FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)), 10))
+                                              Marcar(t, "123456785", "1234")
+                                          End Sub)
     End Sub
 
     ''' <summary>A slot already filled: an entry marked earlier, and an entry again in its window, is

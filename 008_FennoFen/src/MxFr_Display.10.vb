@@ -647,7 +647,8 @@ Partial Public Class MxFr_Display
     Private Sub MxFr_Display_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode <> 0 Then
             ' Digits 1 to 4, top row or numpad, press the matching button. This happens only while
-            ' the button panel is visible and that button is enabled.
+            ' the button panel is visible and that button is enabled. KeyPreview brings them here
+            ' also when a button kept the focus after a click.
             If (e.KeyCode = Keys.NumPad1 Or e.KeyCode = Keys.D1) And Me.btnEntrada.Enabled And Me.PnlBtn.Visible Then btnEntrada_Click(sender, e)
             If (e.KeyCode = Keys.NumPad2 Or e.KeyCode = Keys.D2) And Me.BtnSalColacion.Enabled And Me.PnlBtn.Visible Then BtnSalColacion_Click(sender, e)
             If (e.KeyCode = Keys.NumPad3 Or e.KeyCode = Keys.D3) And Me.BtnEntColacion.Enabled And Me.PnlBtn.Visible Then BtnEntColacion_Click(sender, e)

@@ -333,6 +333,7 @@ Partial Public Class MxFr_Display
         Me.Controls.Add(Me.lblHora)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "MxFr_Display"

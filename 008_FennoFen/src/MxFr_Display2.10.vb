@@ -732,7 +732,8 @@ Partial Public Class MxFr_Display2
 
         If e.KeyCode Then
             ' Keys 1 to 4, on the top row or the numeric keypad, press the matching button only
-            ' while the button panel is shown and that button is enabled.
+            ' while the button panel is shown and that button is enabled. KeyPreview brings them
+            ' here also when a button kept the focus after a click.
             If (e.KeyCode = Keys.NumPad1 Or e.KeyCode = Keys.D1) And btnEntrada.Enabled = True And PnlBtn.Visible = True Then
                 Call btnEntrada_Click(sender, e)
             End If

@@ -326,6 +326,7 @@ Partial Public Class MxFr_Display2
         Me.Controls.Add(Me.lblPersona)
         Me.Controls.Add(Me.lblNTurno)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "MxFr_Display2"
