@@ -68,8 +68,9 @@ Public Module MxFx_Funciones
             Dim lproEst As Diagnostics.Process = Captura_Proceso(Nombre_Aplicacion)
             If Not IsNothing(lproEst) Then
                 lstrRuta = Path.GetDirectoryName(lproEst.MainModule.FileName)
-                ' Under Mono the main module is the runtime, not the program: then its own folder.
-                If Not File.Exists(Path.Combine(lstrRuta, Nombre_Aplicacion & ".exe")) Then lstrRuta = GetAppPath()
+                ' Under Mono the main module is the runtime, not the program (of a process that has
+                ' just ended, only "mono", with no folder): then its own folder.
+                If Not Path.IsPathRooted(lstrRuta) OrElse Not File.Exists(Path.Combine(lstrRuta, Nombre_Aplicacion & ".exe")) Then lstrRuta = GetAppPath()
             Else
                 lstrRuta = GetAppPath()
             End If
