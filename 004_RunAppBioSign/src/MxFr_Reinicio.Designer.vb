@@ -7,8 +7,7 @@ Partial Class MxFr_Reinicio
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
-            ' Mono's NotifyIcon(container) does not join the container: the tray icon is disposed
-            ' here, as one a late tick of TmrGrafico shows again would be left to its finalizer at exit.
+            ' Mono's NotifyIcon(container) does not join the container: the tray icon is disposed here.
             ni_conexion.Dispose()
         End If
         MyBase.Dispose(disposing)

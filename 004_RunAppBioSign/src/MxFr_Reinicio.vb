@@ -19,6 +19,9 @@ Partial Public Class MxFr_Reinicio
         Me.Visible = False
         TmrGrafico = New Timers.Timer
         TmrGrafico.Interval = 300
+        ' The tray icon is shown here, on the form's thread, which Mono needs to hide it again;
+        ' the ticks only change its picture.
+        ni_conexion.Visible = True
         TmrGrafico.Start()
         ' Load blocks here until the restart ends; the timer's Elapsed runs on pool threads, so
         ' the tray icon keeps animating meanwhile.
@@ -46,7 +49,6 @@ Partial Public Class MxFr_Reinicio
         GraIcono.DrawImage(ImgListPcs.Images(CInt([Iterator])), 0, 0, ImgListPcs.Images(CInt([Iterator])).Width, ImgListPcs.Images(CInt([Iterator])).Height)
         GraIcono.Flush()
         ni_conexion.Icon = System.Drawing.Icon.FromHandle(ImgIcono.GetHicon)
-        ni_conexion.Visible = True
         [Iterator] += 1
     End Sub
 
