@@ -188,8 +188,8 @@ Public Class MarcacionTests
     ''' given way; key 2 on his display records his lunch out, here and on the server.</summary>
     Private Sub LaTecla2RegistraLaSalidaAColacion(ByVal marcarLuis As Action)
         EntradaConBotones(2)
-        Dim desde As Integer = t.Log.Length
         marcarLuis()
+        Dim desde As Integer = t.Log.Length
         Threading.Thread.Sleep(3000)
         Xdotool("mousemove --window " & Ventana("Display de Marcacion") & " 300 100")
         Xdotool("key 2")
