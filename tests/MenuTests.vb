@@ -53,7 +53,10 @@ Public Class MenuTests
             Menu(2)
             Hasta(Function() "Forzado".Equals(Consultar(t.Base, "SELECT MX01_APEMAT FROM MX01_PERSONAL WHERE MX01_ID=2").Rows(0)(0)), 60)
             Assert.AreEqual("Forzado", Consultar(t.Base, "SELECT MX01_APEMAT FROM MX01_PERSONAL WHERE MX01_ID=2").Rows(0)(0))
-            StringAssert.Contains("<SHOWDIALOGSYNC>0</SHOWDIALOGSYNC>", File.ReadAllText(Path.Combine(t.Carpeta, "Config", "ConfXML.xml")))
+            ' The menu handler writes "0" back only after the upload and FechasdeProceso, so wait for it too.
+            Dim conf As String = Path.Combine(t.Carpeta, "Config", "ConfXML.xml")
+            Hasta(Function() File.ReadAllText(conf).Contains("<SHOWDIALOGSYNC>0</SHOWDIALOGSYNC>"), 60)
+            StringAssert.Contains("<SHOWDIALOGSYNC>0</SHOWDIALOGSYNC>", File.ReadAllText(conf))
         Finally
             Servidor.EjecutarEnServidor("UPDATE MX01_PERSONAL SET MX01_APEMAT=NULL WHERE MX01_ID=2")
         End Try
