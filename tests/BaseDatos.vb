@@ -36,7 +36,7 @@ Public Module BaseDatos
         File.WriteAllBytes(archivo, New Byte() {})
         Using cn As New OleDbConnection(CadenaJet(archivo))
             cn.Open()
-            Dim esquema As String = File.ReadAllText(Path.Combine(RaizRepositorio, "008_FennoFen", "src", "BD", "MxBiox_Cliente.sql"))
+            Dim esquema As String = File.ReadAllText(Path.Combine(RaizRepositorio, "FennoFen", "src", "BD", "MxBiox_Cliente.sql"))
             esquema = String.Join(vbLf, esquema.Split(CChar(vbLf)).Where(Function(l) Not l.StartsWith("--")))
             For Each sentencia As String In esquema.Split(";"c)
                 If sentencia.Trim() <> "" Then
