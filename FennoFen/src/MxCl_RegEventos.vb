@@ -134,7 +134,7 @@ Public Class MxCl_RegEventos
                     If Id_AsigTurno = 0 Then
                         ' When Presencia is 1, a missing shift assignment is written as 0 instead
                         ' of NULL. Any other Presencia keeps NULL.
-                        If Presencia = 1 Then
+                        If Presencia = tipo_personal.Presencia Then
                             objComando.Parameters.Add("mx10_asigturno", IIf(IsDBNull(TablaTemp.Rows(0).Item("mx10_asigturno")) = True, 0, TablaTemp.Rows(0).Item("mx10_asigturno")))
                         Else
                             objComando.Parameters.Add("mx10_asigturno", IIf(IsDBNull(TablaTemp.Rows(0).Item("mx10_asigturno")) = True, DBNull.Value, TablaTemp.Rows(0).Item("mx10_asigturno")))
@@ -400,7 +400,7 @@ Public Class MxCl_RegEventos
                     objComando.Parameters.Add("mx06_idempresa", IIf(Id_Empresa = 0, DBNull.Value, Id_Empresa))
                     ' The same Presencia rule applies on insert: with Presencia 1, a zero
                     ' Id_AsigTurno is stored as 0, and otherwise as NULL.
-                    If Presencia = 1 Then
+                    If Presencia = tipo_personal.Presencia Then
                         objComando.Parameters.Add("mx10_asigturno", IIf(Id_AsigTurno = 0, 0, Id_AsigTurno))
                     Else
                         objComando.Parameters.Add("mx10_asigturno", IIf(Id_AsigTurno = 0, DBNull.Value, Id_AsigTurno))

@@ -168,7 +168,7 @@ Partial Public Class MxFr_Display
         If ObjEvntCrtdoHoyo.Rows.Count = 0 Then
             ObjConfLOG.EscribirLog(DirLog, "No se encontraron registros abiertos el dìa de hoy", 1)
             '' Aqui pregunta si la persona marca presencia o No
-            If objEmpleado.Presencia = 1 Then ' Marca Presencia
+            If objEmpleado.Presencia = tipo_personal.Presencia Then ' Marca Presencia
                 ObjConfLOG.EscribirLog(DirLog, "Se detecto que la persona marca Presencia", 1)
                 'Ejecutamos algoritmo de Presencia
                 AlgPresencia(objEmpleado, FechaHora, cnbase)
@@ -178,7 +178,7 @@ Partial Public Class MxFr_Display
             End If
         Else
             '' Aqui pregunta si la persona marca presencia o No
-            If objEmpleado.Presencia = 1 Then ' Marca Presencia
+            If objEmpleado.Presencia = tipo_personal.Presencia Then ' Marca Presencia
                 ObjConfLOG.EscribirLog(DirLog, "Se detecto que la persona marca Presencia", 1)
                 'Ejecutamos algoritmo de Presencia
                 AlgPresencia(objEmpleado, FechaHora, cnbase)

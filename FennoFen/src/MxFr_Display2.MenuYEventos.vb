@@ -363,9 +363,9 @@ Partial Public Class MxFr_Display2
         If IsNothing(objVerIdentidad) Then
             objVerIdentidad = New MxFr_VerificaIdent
         Else
-            ' A window whose bEstadoVentana is 2 is replaced with a new instance; otherwise the
+            ' A window whose bEstadoVentana is Cerrado is replaced with a new instance; otherwise the
             ' existing window is shown again.
-            If objVerIdentidad.bEstadoVentana = 2 Then
+            If objVerIdentidad.bEstadoVentana = MxFr_VerificaIdent.EstadoVentana.Cerrado Then
                 objVerIdentidad = Nothing
                 objVerIdentidad = New MxFr_VerificaIdent
             End If

@@ -232,7 +232,7 @@ Public Class MxFr_VerificaIdent
     End Function
 
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
-        bEstadoVentana = 2
+        bEstadoVentana = EstadoVentana.Cerrado
         If DisplayEjecucion = "MxFr_Display" Then
             frmDisplay.ni_Ok.Visible = True
         End If
@@ -246,7 +246,7 @@ Public Class MxFr_VerificaIdent
 
         ' Closing without an outcome counts as a cancel, as with the cancel button.
         If bEstadoVentana = -1 Then
-            bEstadoVentana = 2
+            bEstadoVentana = EstadoVentana.Cerrado
             If DisplayEjecucion = "MxFr_Display" Then
                 frmDisplay.ni_Ok.Visible = True
             End If
