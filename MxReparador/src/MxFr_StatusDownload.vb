@@ -24,6 +24,8 @@ Partial Public Class MxFr_StatusDownload
         pbStatusDownload.Minimum = 0
 
         If Me.Silecioso Then
+            ' The download touches this form's controls, so Elapsed is raised on its thread.
+            Timer_Visualizacion.SynchronizingObject = Me
             Timer_Visualizacion.Start()
         End If
 
