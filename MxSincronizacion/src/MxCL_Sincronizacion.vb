@@ -160,7 +160,7 @@ Public Class MxCL_Sincronizacion
                 fechaUltimoProceso = objSyncBajada.Traer_Proceso(ConfXML.IDCliente).Rows(0).Item("MX66_FECINISUBIDA")
             End If
 
-            If Not IsNothing(fechaUltimoProceso) Then
+            If fechaUltimoProceso <> Nothing Then
                 objSyncSubida.fecha_filtro = fechaUltimoProceso
                 objSyncSubida.AuxFechaHoraStr = Fecha_Str(fechaUltimoProceso)
             Else
