@@ -83,7 +83,7 @@ Public Class MxCl_SinEventos
                         If Reg_Select.Length = 0 Then
                             Reg_Dataset = Dx_Datos.Tables(0).NewRow
                             For Each column_Envio As DataColumn In Dx_Datos.Tables(0).Columns
-                                If Dx_Datos.Tables(0).Columns.Contains(column_Envio.ColumnName) Then
+                                If Tabla_Envio.Columns.Contains(column_Envio.ColumnName) Then
                                     Reg_Dataset(column_Envio.ColumnName) = Fila_Envio(column_Envio.ColumnName)
                                 End If
                             Next
@@ -95,7 +95,7 @@ Public Class MxCl_SinEventos
                             If Not IsNothing(vxFechaActServidor) And Not IsDBNull(vxFechaActServidor) And Not IsNothing(vxFechaActDataSet) And Not IsDBNull(vxFechaActDataSet) Then
                                 If vxFechaActServidor <= vxFechaActDataSet Then
                                     For Each ColDataSet As DataColumn In Dx_Datos.Tables(0).Columns
-                                        If Dx_Datos.Tables(0).Columns.Contains(ColDataSet.ColumnName) Then
+                                        If Tabla_Envio.Columns.Contains(ColDataSet.ColumnName) Then
                                             If Dx_Datos.Tables(0).Columns(ColDataSet.ColumnName).AutoIncrement = False Then
                                                 Reg_Dataset(ColDataSet.ColumnName) = Fila_Envio(ColDataSet.ColumnName)
                                             End If
