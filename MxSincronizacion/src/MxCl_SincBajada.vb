@@ -116,6 +116,7 @@ Public Class MxCl_SincBajada
                 Ds_Result = Nothing
             End If
         Catch ex As Exception
+            Throw
         End Try
         Return Dt_Resultado
     End Function
@@ -158,6 +159,9 @@ Public Class MxCl_SincBajada
                         Dim Dt_Resultado As DataTable
                         Dt_Resultado = New DataTable(Ds_Result.Tables(0).TableName)
                         Dt_Resultado = Ds_Result.Tables(0).Copy
+                        If DsWork.Tables.Contains(Dt_Resultado.TableName) Then
+                            DsWork.Tables.Remove(Dt_Resultado.TableName)
+                        End If
                         DsWork.Tables.Add(Dt_Resultado)
                         Dt_Resultado.Dispose()
                         Dt_Resultado = Nothing
@@ -237,11 +241,19 @@ Public Class MxCl_SincBajada
                 str_busqueda = ""
                 'copia el valor de las primarykey para poder buscar el registro
                 For Each objCol In KeysFloat
-                    str_busqueda = str_busqueda & objCol.ColumnName & " = " & objRow(objCol.ColumnName) & " AND"
+                    If objCol.DataType Is GetType(String) Then
+                        str_busqueda = str_busqueda & objCol.ColumnName & " = '" & Replace(CStr(objRow(objCol.ColumnName)), "'", "''") & "' AND"
+                    Else
+                        str_busqueda = str_busqueda & objCol.ColumnName & " = " & objRow(objCol.ColumnName) & " AND"
+                    End If
                 Next
-                'quita el ultimo and del query
-                str_busqueda = Left(str_busqueda, str_busqueda.Length - 3)
-                rowA = objDsDestino.Tables(0).Select(str_busqueda)
+                If str_busqueda <> "" Then
+                    'quita el ultimo and del query
+                    str_busqueda = Left(str_busqueda, str_busqueda.Length - 3)
+                    rowA = objDsDestino.Tables(0).Select(str_busqueda)
+                Else
+                    rowA = New DataRow() {}
+                End If
 
                 If rowA.Length = 0 Then 'Si no se ha encontrado creamos un nueva registro
 
@@ -291,7 +303,7 @@ Public Class MxCl_SincBajada
 
 
         Catch ex As Exception
-
+            Throw
         End Try
         Return Dt_Result
     End Function
@@ -313,7 +325,7 @@ Public Class MxCl_SincBajada
                 FechaFinBajada = IIf(FechaFinBajada <> Nothing, FechaFinBajada, IIf(DBNull.Value Is Dt_Result.Rows(0).Item("MX66_FECFINBAJADA"), Nothing, Dt_Result.Rows(0).Item("MX66_FECFINBAJADA")))
                 FechaIniSubida = IIf(FechaIniSubida <> Nothing, FechaIniSubida, IIf(DBNull.Value Is Dt_Result.Rows(0).Item("MX66_FECINISUBIDA"), Nothing, Dt_Result.Rows(0).Item("MX66_FECINISUBIDA")))
                 FechaFinSubida = IIf(FechaFinSubida <> Nothing, FechaFinSubida, IIf(DBNull.Value Is Dt_Result.Rows(0).Item("MX66_FECFINSUBIDA"), Nothing, Dt_Result.Rows(0).Item("MX66_FECFINSUBIDA")))
-                Tipo_Proceso = IIf(Tipo_Proceso = "", Tipo_Proceso, Me.Traer_Proceso(Id_Cliente).Rows(0).Item("MX66_PROCESO"))
+                Tipo_Proceso = IIf(Tipo_Proceso <> "", Tipo_Proceso, Me.Traer_Proceso(Id_Cliente).Rows(0).Item("MX66_PROCESO"))
                 Str_SQL = "UPDATE MX66_PROCESOS " & _
                          " SET MX66_FECINIBAJADA=?, " & _
                          " MX66_FECFINBAJADA=?, " & _
@@ -380,7 +392,9 @@ Public Class MxCl_SincBajada
                 Trans.Commit()
             End If
         Catch ex As Exception
-            Trans.Rollback()
+            If Not Trans Is Nothing Then
+                Trans.Rollback()
+            End If
             Blnr_Resultado = False
         End Try
         Return Blnr_Resultado
@@ -419,8 +433,8 @@ Public Class MxCl_SincBajada
                             empty_table = "Delete From " & Nombre_Tabla
                             Truncate_Command = New OleDbCommand(empty_table, Conexion, Trans)
                             Truncate_Command.ExecuteNonQuery()
-                            Trans.Commit()
                         End If
+                        Trans.Commit()
                     Case Tipo_Tablas.Todas
                         OleDbSchemaTable = Conexion.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
                         DvSchemaTable = New DataView(OleDbSchemaTable)
@@ -444,7 +458,9 @@ Public Class MxCl_SincBajada
             End If
         Catch ex As Exception
             Dim loc_exception As Exception = ex
-            Trans.Rollback()
+            If Not Trans Is Nothing Then
+                Trans.Rollback()
+            End If
         End Try
     End Function
     Public Enum Tipo_Tablas
