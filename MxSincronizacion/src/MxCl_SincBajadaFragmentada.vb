@@ -187,10 +187,14 @@ Public Class MxCl_SincBajadaFragmentada
                 'Ciclo para cada registro del listado de sus tablas sincronizables en la movil()
                 SelWork = ""
                 For Each DtcWork In col_pk_
-                    SelWork = SelWork & DtcWork.ColumnName & " = " & DrwWork.Item(DtcWork.ColumnName) & " AND "
+                    SelWork = SelWork & DtcWork.ColumnName & " = " & Valor_Filtro(DrwWork.Item(DtcWork.ColumnName)) & " AND "
                 Next
-                SelWork = Left(SelWork, SelWork.Length - 4)
-                rows_ = objDsLocal.Tables(0).Select(SelWork)
+                If SelWork.Length > 0 Then
+                    SelWork = Left(SelWork, SelWork.Length - 4)
+                    rows_ = objDsLocal.Tables(0).Select(SelWork)
+                Else
+                    rows_ = New DataRow() {}
+                End If
                 If rows_.Length = 0 Then
                     'No se encontro el registro entonces se agrega
                     DtrWork = objDsLocal.Tables(0).NewRow()
@@ -212,6 +216,16 @@ Public Class MxCl_SincBajadaFragmentada
             Next
         End If
     End Sub
+
+    Private Function Valor_Filtro(ByVal Valor As Object) As String
+        If TypeOf Valor Is String OrElse TypeOf Valor Is Char OrElse TypeOf Valor Is Guid Then
+            Return "'" & Convert.ToString(Valor).Replace("'", "''") & "'"
+        End If
+        If TypeOf Valor Is Date Then
+            Return "#" & CDate(Valor).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
+        End If
+        Return Convert.ToString(Valor, System.Globalization.CultureInfo.InvariantCulture)
+    End Function
 
     Public Function Traer_Proceso(ByVal Id_Cliente As Long) As DataTable
         Dim Da As OleDbDataAdapter
@@ -243,7 +257,7 @@ Public Class MxCl_SincBajadaFragmentada
                 FechaFinBajada = IIf(FechaFinBajada <> Nothing, FechaFinBajada, IIf(DBNull.Value Is DsExis.Rows(0)("MX66_FECFINBAJADA"), Nothing, DsExis.Rows(0)("MX66_FECFINBAJADA")))
                 FechaIniSubida = IIf(FechaIniSubida <> Nothing, FechaIniSubida, IIf(DBNull.Value Is DsExis.Rows(0)("MX66_FECINISUBIDA"), Nothing, DsExis.Rows(0)("MX66_FECINISUBIDA")))
                 FechaFinSubida = IIf(FechaFinSubida <> Nothing, FechaFinSubida, IIf(DBNull.Value Is DsExis.Rows(0)("MX66_FECFINSUBIDA"), Nothing, DsExis.Rows(0)("MX66_FECFINSUBIDA")))
-                Tipo_Proceso = IIf(Tipo_Proceso = "", Tipo_Proceso, Traer_Proceso(Id_Cliente).Rows(0)("MX66_PROCESO"))
+                Tipo_Proceso = IIf(Tipo_Proceso <> "", Tipo_Proceso, Traer_Proceso(Id_Cliente).Rows(0)("MX66_PROCESO"))
                 sql = "UPDATE MX66_PROCESOS  SET MX66_FECINIBAJADA=?, " & _
                             " MX66_FECFINBAJADA=?, " & _
                             "MX66_FECINISUBIDA=?, " & _
@@ -372,9 +386,13 @@ Public Class MxCl_SincBajadaFragmentada
                         Dv = Nothing
                         Transaccion.Commit()
                 End Select
+                Truncate_Tabla = True
             End If
         Catch ex As Exception
-            Transaccion.Rollback()
+            If Transaccion IsNot Nothing Then
+                Transaccion.Rollback()
+            End If
+            Truncate_Tabla = False
         End Try
     End Function
 
