@@ -61,6 +61,7 @@ Public Class MxCl_SincSubida
                     For Each objDataColumn In dtTabla.PrimaryKey
                         strWhere = strWhere & objDataColumn.ColumnName & "=? and "
                     Next
+                    If strWhere.Length = 0 Then Continue For
                     strWhere = Microsoft.VisualBasic.Left(strWhere, strWhere.Length - 4)
                     Strsql &= strWhere
                     For Each rwRegistro In dtTabla.Rows
@@ -85,7 +86,10 @@ Public Class MxCl_SincSubida
                                 cmdComando = Nothing
                                 tranDatos.Commit()
                             Catch ex As Exception
-                                tranDatos.Rollback()
+                                Try
+                                    If Not IsNothing(tranDatos) Then tranDatos.Rollback()
+                                Catch
+                                End Try
                                 Insertar_Registros = False
 
                                 If Not IsNothing(Objeto_Log) Then
@@ -211,6 +215,9 @@ Public Class MxCl_SincSubida
             End If
             Return objDt
         Catch ex As Exception
+            If Not IsNothing(objConf) Then
+                objConf.EscribirLogs(String.Format("Error al consultar la tabla {0}: {1}.", nombre_tabla, ex.Message), _MxTipoLog.AvisoControlado)
+            End If
             Return objDt
         End Try
     End Function
