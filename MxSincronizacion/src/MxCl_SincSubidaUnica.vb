@@ -109,6 +109,8 @@ Public Class MxCl_SincSubidaUnica
                             Objeto_Log.EscribirLogs("-", _MxTipoLog.AvisoControlado)
                         End If
                         Reserva_IdServer = False
+                    Finally
+                        If Not IsNothing(wsBiox) Then wsBiox.Dispose()
                     End Try
                 End If
             End If
