@@ -121,6 +121,7 @@ Public Class MxCl_SincronizacionFragmentada
 
                 Dim objTransaccion As OleDbTransaction
                 objTransaccion = Objeto_Conexion.BeginTransaction()
+                Try
                 'Iniciando el proceso de actualizacion
                 'Actualizando la informacion de cada archivo xml
                 If Not IsNothing(ColecArchivos) And bLoteSincronizacion Then
@@ -180,6 +181,18 @@ Public Class MxCl_SincronizacionFragmentada
                 Else
                     objTransaccion.Rollback()
                 End If
+                Catch
+                    If bSincronizacion Then
+                        FormaEstado.Close()
+                        FormaEstado.Dispose()
+                        FormaEstado = Nothing
+                        bSincronizacion = False
+                    End If
+                    If Not IsNothing(objTransaccion.Connection) Then objTransaccion.Rollback()
+                    Throw
+                Finally
+                    objTransaccion.Dispose()
+                End Try
             End If
         End If
 
