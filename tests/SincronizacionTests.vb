@@ -20,6 +20,22 @@ Public Class SincronizacionTests
         Assert.AreEqual("B", dt.Rows(0)("MX04_NOMBRE"))
         Assert.AreEqual(9, CInt(dt.Rows(1)("MX04_ID")))
         Assert.AreEqual("C", dt.Rows(1)("MX04_NOMBRE"))
+
+        ' A server table without one of the client's columns still inserts and updates the
+        ' columns it has.
+        Dim parcial As New DataTable()
+        parcial.Columns.Add("MX04_ID", GetType(Integer))
+        parcial.Columns.Add("MX04_NOMBRE", GetType(String))
+        parcial.Rows.Add(5, "E")
+        parcial.Rows.Add(12, "D")
+        Using cn As New OleDbConnection(CadenaJet(archivo))
+            cn.Open()
+            MxSincronizacion.MxFc_Funciones.Actualiza_TablaBD(parcial, "MX04_TURNO", "MX04_ID", cn)
+        End Using
+        dt = Consultar(archivo, "SELECT MX04_ID, MX04_NOMBRE FROM MX04_TURNO ORDER BY MX04_ID")
+        Assert.AreEqual(3, dt.Rows.Count)
+        Assert.AreEqual("E", dt.Rows(0)("MX04_NOMBRE"))
+        Assert.AreEqual("D", dt.Rows(2)("MX04_NOMBRE"))
     End Sub
 End Class
 

@@ -29,7 +29,7 @@ Public Module MxFc_Funciones
                         If Reg_Select.Length = 0 Then
                             Reg_Dataset = Dx_Datos.Tables(0).NewRow
                             For Each column_Envio As DataColumn In Dx_Datos.Tables(0).Columns
-                                If Dx_Datos.Tables(0).Columns.Contains(column_Envio.ColumnName) Then
+                                If Tabla_Envio.Columns.Contains(column_Envio.ColumnName) Then
                                     Reg_Dataset(column_Envio.ColumnName) = Fila_Envio(column_Envio.ColumnName)
                                 End If
                             Next
@@ -37,7 +37,7 @@ Public Module MxFc_Funciones
                         Else
                             Reg_Dataset = Reg_Select(0)
                             For Each ColDataSet As DataColumn In Dx_Datos.Tables(0).Columns
-                                If Dx_Datos.Tables(0).Columns.Contains(ColDataSet.ColumnName) Then
+                                If Tabla_Envio.Columns.Contains(ColDataSet.ColumnName) Then
                                     If Dx_Datos.Tables(0).Columns(ColDataSet.ColumnName).AutoIncrement = False Then
                                         Reg_Dataset(ColDataSet.ColumnName) = Fila_Envio(ColDataSet.ColumnName)
                                     End If
@@ -50,6 +50,7 @@ Public Module MxFc_Funciones
                 End If
             End If
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
