@@ -40,7 +40,7 @@ Public Class MxCL_ConfXML
                 Dim sw As StreamWriter = File.AppendText(fic)
                 If ROTADO = True Then sw.WriteLine(Now.ToString + ": Se ha rotado el Archivo de Log Automaticamente")
 
-                If Evento.Substring(0, 1) <> "-" Then
+                If Not Evento.StartsWith("-") Then
                     sw.WriteLine(Now.ToString + ": " + Evento)
                 Else
                     sw.WriteLine(Now.ToString + ": -----------------------------------------------------------------------")
@@ -97,7 +97,7 @@ Public Class MxCL_ConfXML
                 HttpColeccion.Add(Http3)
                 Http4 = Datos_tabla.Rows(i)("Http4")
                 HttpColeccion.Add(Http4)
-                If Datos_tabla.Columns.Contains("IDPUNTO") Then
+                If Datos_tabla.Columns.Contains("IDCliente") Then
                     IDCliente = IIf(Datos_tabla.Rows(i)("IDCliente") = "", 0, Datos_tabla.Rows(i)("IDCliente"))
                 Else
                     IDCliente = 0
@@ -238,7 +238,7 @@ Public Class MxCL_ConfXML
                 Dim sw As StreamWriter = File.AppendText(fic)
                 If ROTADO = True Then sw.WriteLine(Now.ToString + ": Se ha rotado el Archivo de Log Automaticamente")
 
-                If Evento.Substring(0, 1) <> "-" Then
+                If Not Evento.StartsWith("-") Then
                     sw.WriteLine(Now.ToString + ": " + Evento)
                 Else
                     sw.WriteLine(Now.ToString + ": -----------------------------------------------------------------------")
