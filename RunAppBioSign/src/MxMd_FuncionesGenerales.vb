@@ -35,11 +35,14 @@ Module MxMd_FuncionesGenerales
         Dim ProcesosAplicacion() As Process = MxStdBioSign.ProcesosPorNombre(Aplicacion)
         Try
             For Each Proceso In ProcesosAplicacion
-                ' Throws for a process that cannot be inspected, which skips the remaining kills
-                ' and the relaunch.
-                NombreProceso = Proceso.MainModule.FileName
-                Proceso.Kill()
-                Proceso.WaitForExit()
+                Try
+                    ' Throws for a process that cannot be inspected; that process is skipped
+                    ' and the remaining kills and the relaunch go on.
+                    NombreProceso = Proceso.MainModule.FileName
+                    Proceso.Kill()
+                    Proceso.WaitForExit()
+                Catch ex As Exception
+                End Try
             Next
             ' Relaunches even when no copy was running.
             EjecutaBioSign(Direccion)
