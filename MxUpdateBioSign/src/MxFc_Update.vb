@@ -10,6 +10,7 @@ Module MxFc_Zip
         End If
         Dim fsZipIn As System.IO.FileStream = System.IO.File.OpenRead(RutaZIP)
         Dim streamZip As New ZipInputStream(fsZipIn)
+        Try
 
         Dim entrada As ZipEntry
         Dim destPath As String
@@ -17,6 +18,9 @@ Module MxFc_Zip
             entrada = streamZip.GetNextEntry()
             If entrada Is Nothing Then
                 Exit While
+            End If
+            If entrada.IsDirectory Then
+                Continue While
             End If
             destPath = Ruta + "\" + VersionServer + "\" + System.IO.Path.GetFileName(entrada.Name)
 
@@ -34,6 +38,7 @@ Module MxFc_Zip
             Dim buffer(2048) As Byte
             Dim size As Integer
 
+            Try
             Do
                 size = streamZip.Read(buffer, 0, buffer.Length)
                 If size > 0 Then
@@ -43,9 +48,13 @@ Module MxFc_Zip
                 End If
             Loop
 
+            Finally
             fs.Close()
+            End Try
         End While
+        Finally
         streamZip.Close()
+        End Try
         If renombrar Then
             System.IO.File.Copy(RutaZIP, RutaZIP + ".descomprimido")
         End If
