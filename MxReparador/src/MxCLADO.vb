@@ -23,10 +23,10 @@ Public Class MxCl_Descarga
                                Optional ByRef Etiqueta_Estado As System.Windows.Forms.Label = Nothing) As Boolean
         Dim int As Integer
         Dim bytes(999) As Byte
-        Dim fs As FileStream
-        Dim responsestream As Stream
+        Dim fs As FileStream = Nothing
+        Dim responsestream As Stream = Nothing
         Dim Solicitud As System.Net.HttpWebRequest
-        Dim Respuesta As System.Net.HttpWebResponse
+        Dim Respuesta As System.Net.HttpWebResponse = Nothing
         Dim resultado As Boolean = False
 
         Try
@@ -71,6 +71,10 @@ Public Class MxCl_Descarga
             End If
         Catch ex As Exception
             resultado = False
+        Finally
+            If Not IsNothing(responsestream) Then responsestream.Close()
+            If Not IsNothing(fs) Then fs.Close()
+            If Not IsNothing(Respuesta) Then Respuesta.Close()
         End Try
         Return resultado
     End Function
@@ -96,8 +100,8 @@ Public Class MxCl_Descarga
                 AplicacionCliente = Captura_Proceso(Nombre_Aplicacion)
                 If Not IsNothing(AplicacionCliente) Then
                     AplicacionCliente.Kill()
-                    ' This waits at most 10 milliseconds for the process to end.
-                    AplicacionCliente.WaitForExit(10)
+                    ' This waits until the process has ended.
+                    AplicacionCliente.WaitForExit()
                     AplicacionCliente.Dispose()
                 End If
                 AplicacionCliente = Nothing
@@ -113,6 +117,7 @@ Public Class MxCl_Descarga
                 Else
                     IO.File.Copy(Ruta_ArchivoBDReparada, Ruta_Destino)
                 End If
+                Reponer_BaseDatosApp = True
             End If
         End If
 
