@@ -149,8 +149,8 @@ Public Module MxFx_Funciones
     End Function
     Public Function Descomprimir_Archivo(ByVal Ruta_Archivo As String, ByVal Carpeta_Descomprimido As String, Optional ByVal Eliminar_Archivo As Boolean = False) As Boolean
         Descomprimir_Archivo = False
-        Dim s As ZipInputStream
-        Dim streamWriter As FileStream
+        Dim s As ZipInputStream = Nothing
+        Dim streamWriter As FileStream = Nothing
         Dim ent As ZipEntry
         Dim size As Integer
         Dim data(2048) As Byte
@@ -184,6 +184,8 @@ Public Module MxFx_Funciones
                 Descomprimir_Archivo = True
             End If
         Catch ex As Exception
+            If Not IsNothing(streamWriter) Then streamWriter.Close()
+            If Not IsNothing(s) Then s.Close()
             Descomprimir_Archivo = False
         End Try
     End Function
@@ -238,7 +240,6 @@ Public Module MxFx_Funciones
         Dim loConf As New MxCL_ConfXML(MxVar_Entorno.FileConf)
         loConf.EscribirLog(MxVar_Entorno.DirLog, "Fx Ejecutar aplicacion", 1)
 
-        proc = New Process()
         psi = New ProcessStartInfo()
         With psi
             .FileName = Path.Combine(Carpeta_Aplicacion, Nombre_AplicacionConExtension)
@@ -247,10 +248,12 @@ Public Module MxFx_Funciones
 
             loConf.EscribirLog(MxVar_Entorno.DirLog, "Start", 1)
 
-            Process.Start(psi)
+            proc = Process.Start(psi)
         End With
-        proc.Close()
-        proc.Dispose()
+        If Not IsNothing(proc) Then
+            proc.Close()
+            proc.Dispose()
+        End If
 
         loConf.EscribirLog(MxVar_Entorno.DirLog, "Fin ejecutar", 1)
 
@@ -261,6 +264,7 @@ Public Module MxFx_Funciones
         If Not IsNothing(lproc) Then
             lproc.Kill()
             lproc.WaitForExit(10)
+            Apagar_Aplicacion = True
             GC.Collect()
             GC.WaitForPendingFinalizers()
             lproc.Dispose()
