@@ -41,7 +41,7 @@ Module MxMain_Reparador
             End Select
 
         End If
-        lfrmStatus.Dispose()
+        If lfrmStatus IsNot Nothing Then lfrmStatus.Dispose()
         lfrmStatus = Nothing
     End Sub
 End Module
