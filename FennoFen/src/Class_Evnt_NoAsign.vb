@@ -290,7 +290,7 @@ Public Class MxCl_EvnFallido
                     ' Fecha_Intento is an untyped Optional, so it may arrive as a date or as text.
                     ' Nothing keeps the stored value.
                     Fecha_Intento = IIf(Fecha_Intento Is Nothing, IIf(IsDBNull(Tabla.Rows(0)("fechaintento")), Nothing, Tabla.Rows(0)("fechaintento")), Fecha_Intento)
-                    If Fecha_Intento.Trim Is Nothing Then
+                    If Fecha_Intento Is Nothing Then
                         .Parameters.Add("fechaintento", DBNull.Value)
                     Else
                         ' Setting OleDbType.Date after Add makes the provider send the value as a
@@ -298,9 +298,9 @@ Public Class MxCl_EvnFallido
                         .Parameters.Add("fechaintento", Fecha_Intento).OleDbType = OleDbType.Date
                     End If
 
-                    ' A blank Fecha_Eliminacion keeps the stored deletion date, or an empty string
+                    ' A blank Fecha_Eliminacion keeps the stored deletion date, or Nothing
                     ' if none is stored.
-                    Fecha_Eliminacion = IIf(Fecha_Eliminacion.Trim = "", IIf(IsDBNull(Tabla.Rows(0)("fechaeliminacion")), "", Tabla.Rows(0)("fechaeliminacion")), Fecha_Eliminacion)
+                    Fecha_Eliminacion = IIf(Fecha_Eliminacion Is Nothing OrElse Fecha_Eliminacion.ToString.Trim = "", IIf(IsDBNull(Tabla.Rows(0)("fechaeliminacion")), Nothing, Tabla.Rows(0)("fechaeliminacion")), Fecha_Eliminacion)
                     If Fecha_Eliminacion Is Nothing Then
                         .Parameters.Add("@fechaeliminacion", DBNull.Value)
                     Else
