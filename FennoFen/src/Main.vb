@@ -58,6 +58,12 @@ Module Main
 
         Catch ex As Exception
             EscribirLogAux(DirLog, "error de configs", 1)
+            If Not VerificarFileConf() Then
+                EscribirLogAux(DirLog, "-", 1)
+                EscribirLogAux(DirLog, "Aplicacion Finalizada.", 1)
+                MessageBox.Show("Error 1722: No se puede abrir la aplicacion, comuniquese con el administrador.")
+                Exit Sub
+            End If
         End Try
 
 
@@ -143,7 +149,9 @@ Module Main
         Dim oArchivo As New IO.FileInfo(FileBD)
 
         ' Converts bytes to megabytes with floating division, e.g. 5,242,880 / 1024 / 1024 = 5.
-        TamañoBD = oArchivo.Length / 1024 / 1024
+        If oArchivo.Exists Then
+            TamañoBD = oArchivo.Length / 1024 / 1024
+        End If
 
         Dim oCompact As New MxCl_CompactaBase
 
@@ -152,7 +160,7 @@ Module Main
         EscribirLogAux(DirLog, "Escribiendo en el log el IdPunto y el IDCliente.", 1)
 
 
-        Dim objConeccionSinUnico As OleDb.OleDbConnection
+        Dim objConeccionSinUnico As OleDb.OleDbConnection = Nothing
         Dim objBorrado As MxWs_BorradoBD.MxWs_LimpiezaBD = Nothing
         Try
             objConeccionSinUnico = New OleDb.OleDbConnection
@@ -195,6 +203,9 @@ Module Main
             objBorrado.Dispose()
         End If
         objBorrado = Nothing
+        If Not objConeccionSinUnico Is Nothing Then
+            objConeccionSinUnico.Dispose()
+        End If
         objConeccionSinUnico = Nothing
 
         ' TraerFHServer reads NumPunto, so it uses the right point only after this assignment.
@@ -227,11 +238,13 @@ Module Main
                 objFechaServer.Url = strUrlWebService & strHTTP & URLFechas
                 objFechaServer.GrabarInstanciaPunto(Conf_XML.IDPunto, PassCliente, NumeroInstancia)
                 ' Only the first server receives the instance number. Any error here, including a
-                ' parse failure, is dropped without a log entry.
+                ' parse failure, is logged and start-up continues.
                 Exit For
             Next
         Catch ex As Exception
-
+            Conf_XML.EscribirLog(DirLog, "-", 1)
+            Conf_XML.EscribirLog(DirLog, "Error al registrar la instancia", 1)
+            Conf_XML.EscribirLog(DirLog, "Error :" & ex.Message, 1)
         End Try
 
 
@@ -500,8 +513,7 @@ Module Main
             IO.File.Copy(Ruta, FileConf, True)
 
             IO.File.SetAttributes(FileConf, IO.FileAttributes.ReadOnly)
-            IO.File.SetAttributes(Ruta, IO.FileAttributes.ReadOnly)
-            IO.File.SetAttributes(Ruta, IO.FileAttributes.Hidden)
+            IO.File.SetAttributes(Ruta, IO.FileAttributes.ReadOnly Or IO.FileAttributes.Hidden)
 
             Resp = True
             Return Resp
