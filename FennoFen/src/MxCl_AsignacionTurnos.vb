@@ -235,10 +235,10 @@ Public Class MxCl_AsignacionTurnos
 
 
         End If
-        ' The update runs only when the assignment was found and an open event already references
-        ' it. If no open event references it, Turno_Liberado is True and nothing is written. The
+        ' The update runs only when the assignment was found and no open event references it yet
+        ' (Turno_Liberado is True). If an open event already references it, nothing is written. The
         ' row written is Reg_Evento's first row, not necessarily the open event that was found.
-        If CnvRes_TurnpsASIG.Rows.Count > 0 And Turno_Liberado = False Then
+        If CnvRes_TurnpsASIG.Rows.Count > 0 And Turno_Liberado = True Then
 
             ' OleDb binds "?" by position, not by name. The Add calls below must stay in the same
             ' order as the SET list, followed by MX13_ID.
