@@ -97,6 +97,7 @@ Public Class MxCl_CompactaBase
         Dim Fecha As Date
         CnBase.ConnectionString = Mx_Def_Generales.strCon   'Conexion
         CnBase.Open()
+        Try
         Fecha = FechaHoraReal()
 
         Dim Reg_evento As New MxCl_RegEventos(CnBase)
@@ -105,7 +106,9 @@ Public Class MxCl_CompactaBase
         Reg_evento.Elimina_RegEventos_Antiguos(Fecha)
         AsigTurno = Nothing
         Reg_evento = Nothing
+        Finally
         CnBase.Close()
+        End Try
         CnBase = Nothing
     End Sub
 End Class
