@@ -147,9 +147,10 @@ Public Class MxCl_Estructura
     Function Tipo_de_Campo_BD(ByVal Tabla As String) As String
         Dim dtCampos As New DataTable
         Dim SQL As String = "SELECT DATA_TYPE " & _
-        "FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = MX01_PERSONAL " & _
-        "AND COLUMN_NAME = MX01_CODEMPLEADO"
+        "FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = ? " & _
+        "AND COLUMN_NAME = 'MX01_CODEMPLEADO'"
         Dim Acampos As New OleDbDataAdapter(SQL, Con)
+        Acampos.SelectCommand.Parameters.AddWithValue("@Tabla", Tabla)
         Acampos.MissingSchemaAction = MissingSchemaAction.AddWithKey
         Acampos.Fill(dtCampos)
         Return dtCampos.Rows(0).Item(0)
