@@ -15,8 +15,9 @@ Public Class MxCl_Excel
     Public Function exportar_aexcel(ByVal Tabla_Contenido As System.Data.DataTable, ByVal nombre_excel As String, ByVal nombre_hoja As String) As Boolean
 
         exportar_aexcel = False
+        Dim objApp As Application = Nothing
         Try
-            Dim objApp As New Application
+            objApp = New Application
 
             Dim objLibro As Workbook
             Dim objHoja As Worksheet
@@ -76,6 +77,14 @@ Public Class MxCl_Excel
             release_com(objApp)
             exportar_aexcel = True
         Catch ex As Exception
+            If objApp IsNot Nothing Then
+                Try
+                    objApp.DisplayAlerts = False
+                    objApp.Quit()
+                Catch
+                End Try
+                release_com(objApp)
+            End If
             exportar_aexcel = False
         End Try
 

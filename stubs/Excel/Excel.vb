@@ -1,7 +1,8 @@
 ' STAND-IN for the Excel program, reached through Microsoft.Office.Interop.Excel, which cannot
 ' be had here. The names BioSign calls: an application with its workbooks and the active sheet's
 ' cells; SaveAs writes the cells given to the file as a SpreadsheetML workbook (which Excel opens
-' as .xls). There is no window: Visible, WindowState and Quit change nothing on screen.
+' as .xls). There is no window: Visible, WindowState, DisplayAlerts and Quit change nothing on
+' screen.
 Imports System.IO
 Imports System.Security
 
@@ -17,6 +18,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
         Public ReadOnly Property Workbooks As Workbooks
         Public Property Visible As Boolean
         Public Property WindowState As XlWindowState = XlWindowState.xlNormal
+        Public Property DisplayAlerts As Boolean = True
 
         Public Sub New()
             Workbooks = New Workbooks(Me)
