@@ -115,7 +115,7 @@ Public Class MxCl_IconoMagic
         Dim X As Single = VB6.PixelsToTwipsY(eventArgs.Y)
         Y = VB6.PixelsToTwipsY(eventArgs.X)
     
-        pt = New Point(CInt(p_Icono.Handle.ToInt32), p_Icono.Handle.ToInt32 - 1)
+        pt = p_form.PointToClient(System.Windows.Forms.Cursor.Position)
         Msg = CInt(Y / VB6.TwipsPerPixelX)
         '// caso rejestracji
         Select Case Msg
@@ -169,7 +169,7 @@ Public Class MxCl_IconoMagic
         Shell_NotifyIcon(NIM_DELETE, Notify)
     End Sub
     Public Sub Modifica_Icono(ByVal ico As System.Drawing.Icon)
-        Me.Visible = False
+        Me.Visible = True
         With Notify
             .hIcon = ico.Handle.GetHashCode
             ' 2 is NIF_ICON: only the icon changes, and the tooltip and balloon are left as they
@@ -181,7 +181,7 @@ Public Class MxCl_IconoMagic
 
 
     Public Sub Modifica_Globo()
-        Me.Visible = False
+        Me.Visible = True
         With Notify
             ' Resending with flags 23 shows the stored balloon text again. A double-click on the
             ' icon calls this.
