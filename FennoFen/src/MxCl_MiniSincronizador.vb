@@ -21,14 +21,16 @@ Public Class MxCl_MiniSincronizador
     Public Sub Agregar_RegaCola(ByVal IdRegEvento As Long)
         ' An ID already waiting in the queue is not added twice. Boxed Long values compare by
         ' value, so an equal ID matches.
-        If Not Me.Cola.Contains(IdRegEvento) Then
-            Cola.Enqueue(IdRegEvento)
-        End If
-        ' No restart while a drain is running. That drain's loop picks up the new item, and items
-        ' added after the loop ends are caught by the restart check in the handler.
-        If Me.Cola.Count > 0 And Not TimerMiniSinc.Enabled And Not FlagMiniSincronizando Then
-            TimerMiniSinc.Start()
-        End If
+        SyncLock Me.Cola.SyncRoot
+            If Not Me.Cola.Contains(IdRegEvento) Then
+                Cola.Enqueue(IdRegEvento)
+            End If
+            ' No restart while a drain is running. That drain's loop picks up the new item, and items
+            ' added after the loop ends are caught by the restart check in the handler.
+            If Me.Cola.Count > 0 And Not TimerMiniSinc.Enabled And Not FlagMiniSincronizando Then
+                TimerMiniSinc.Start()
+            End If
+        End SyncLock
     End Sub
 
 
@@ -46,7 +48,11 @@ Public Class MxCl_MiniSincronizador
                     ' the event being processed was already dequeued, so it is not put back.
                     While Me.Cola.Count > 0
                         'Sincronizar el evento 
-                        Me.Sincronizar(Cola.Dequeue, ConexioLocal)
+                        Dim IdSiguiente As Object
+                        SyncLock Me.Cola.SyncRoot
+                            IdSiguiente = Cola.Dequeue
+                        End SyncLock
+                        Me.Sincronizar(IdSiguiente, ConexioLocal)
 
                     End While
 
@@ -58,10 +64,12 @@ Public Class MxCl_MiniSincronizador
 
             End If
             ' Restarts for items left after an exception or added during the pass.
-            If Me.Cola.Count > 0 And Not TimerMiniSinc.Enabled Then  'en caso de que ya no tenga vida la coneccion
-                TimerMiniSinc.Start()
-            End If
-            FlagMiniSincronizando = False
+            SyncLock Me.Cola.SyncRoot
+                FlagMiniSincronizando = False
+                If Me.Cola.Count > 0 And Not TimerMiniSinc.Enabled Then  'en caso de que ya no tenga vida la coneccion
+                    TimerMiniSinc.Start()
+                End If
+            End SyncLock
         End If
     End Sub
 
