@@ -46,6 +46,7 @@ Public Class MxCl_Punto
                 traer_sucursal = 0
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Function
     Public Function FH_Procesos() As DataTable
