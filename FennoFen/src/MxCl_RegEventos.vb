@@ -267,7 +267,7 @@ Public Class MxCl_RegEventos
                     ' stored NULL stays NULL. Any other value, including 0, is written as passed.
                     If Reg_Cerrado = -1 Then
                         If IsDBNull(TablaTemp.Rows(0).Item("mx13_regcerrado")) = True Then
-                            objComando.Parameters.Add("mx13_regcerrado", Nothing).OleDbType = OleDbType.BigInt
+                            objComando.Parameters.Add("mx13_regcerrado", DBNull.Value).OleDbType = OleDbType.BigInt
                         Else
                             objComando.Parameters.Add("mx13_regcerrado", IIf(CType(TablaTemp.Rows(0).Item("mx13_regcerrado"), Integer) = 0, 0, CType(TablaTemp.Rows(0).Item("mx13_regcerrado"), Integer))).OleDbType = OleDbType.BigInt
                         End If
@@ -285,7 +285,7 @@ Public Class MxCl_RegEventos
 
                     If Reg_Corregido = -1 Then
                         If IsDBNull(TablaTemp.Rows(0).Item("mx13_regcorregido")) = True Then
-                            objComando.Parameters.Add("mx13_regcorregido", Nothing).OleDbType = OleDbType.BigInt
+                            objComando.Parameters.Add("mx13_regcorregido", DBNull.Value).OleDbType = OleDbType.BigInt
                         Else
                             objComando.Parameters.Add("mx13_regcorregido", IIf(CType(TablaTemp.Rows(0).Item("mx13_regcorregido"), Integer) = 0, 0, CType(TablaTemp.Rows(0).Item("mx13_regcorregido"), Integer))).OleDbType = OleDbType.BigInt
                         End If
@@ -302,7 +302,7 @@ Public Class MxCl_RegEventos
                     End If
 
                     If Id_Punto = 0 Then
-                        objComando.Parameters.Add("mx05_id", IIf(IsDBNull(TablaTemp.Rows(0).Item("mx05_id")) = True, "", TablaTemp.Rows(0).Item("mx05_id")))
+                        objComando.Parameters.Add("mx05_id", IIf(IsDBNull(TablaTemp.Rows(0).Item("mx05_id")) = True, DBNull.Value, TablaTemp.Rows(0).Item("mx05_id")))
                     Else
                         objComando.Parameters.Add("mx05_id", Id_Punto)
                     End If
@@ -324,7 +324,7 @@ Public Class MxCl_RegEventos
                         ' 10:01.
                         objComando.Parameters.Add("fechaactualizacion", Fecha_Server.AddMinutes(1)).OleDbType = OleDbType.Date
                     Else
-                        objComando.Parameters.Add("fechaactualizacion", Fecha_Server.AddMinutes(1)).DbType = DbType.Date
+                        objComando.Parameters.Add("fechaactualizacion", Fecha_Server.AddMinutes(1)).OleDbType = OleDbType.Date
                     End If
 
                     If Id_Servidor = 0 Then
@@ -495,6 +495,7 @@ Public Class MxCl_RegEventos
                     IdResultado = CLng(Identity(objConeccion, objTrans))
                 Catch ex As Exception
                     objTrans.Rollback()
+                    If FH1 IsNot Nothing Then Flag_FechaInsert = CDate(Nothing)
                 End Try
                 objComando.Dispose()
                 objComando = Nothing
@@ -544,6 +545,8 @@ Public Class MxCl_RegEventos
         objAdaptador.SelectCommand.Parameters.Add("@MX10_FECHA", paramDesde.Date)
         objAdaptador.MissingSchemaAction = MissingSchemaAction.AddWithKey
         objAdaptador.Fill(tabla)
+        objAdaptador.SelectCommand.Dispose()
+        objAdaptador.Dispose()
         objAdaptador = Nothing
     End Sub
 
