@@ -163,11 +163,10 @@ Public Class MxCl_Seccion
         da.MissingSchemaAction = MissingSchemaAction.AddWithKey
         da.Fill(dt)
 
-        ' A NULL MX19_DESCRIPCION or MX19_NOMBRE throws InvalidCastException on assignment to the
-        ' String field.
+        ' A NULL MX19_DESCRIPCION or MX19_NOMBRE is read as an empty string.
         If (dt.Rows.Count > 0) Then
-            Nombre = dt.Rows(0).Item("MX19_nombre")
-            Descripcion = dt.Rows(0).Item("MX19_descripcion")
+            Nombre = dt.Rows(0).Item("MX19_nombre").ToString()
+            Descripcion = dt.Rows(0).Item("MX19_descripcion").ToString()
         End If
 
     End Sub
