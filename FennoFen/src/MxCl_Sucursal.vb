@@ -547,7 +547,7 @@ Public Class MxCl_Sucursal
         End If
 
         strSQL += ",FechaActualizacion=getdate()"
-        strSQL += " WHERE mx07_Id=" & Id_Sucursal
+        strSQL += " WHERE mx07_Id=?"
 
         cm = New OleDbCommand(strSQL, cnBase)
 
