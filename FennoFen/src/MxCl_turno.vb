@@ -324,7 +324,7 @@ Public Class MxCl_Turno
                                "AND       " & _
                                "mx10_FH1 > DateAdd(hh, 1, getdate())  " & _
                                "ORDER BY  " & _
-                               "MX10_FH1 ASC  " & _
+                               "MX01_ID ASC, MX10_FH1 ASC  " & _
                                "   "
 
         Dim da As New OleDb.OleDbDataAdapter(sql, cnBase)
@@ -337,10 +337,9 @@ Public Class MxCl_Turno
         da.Fill(dt)
 
 
-            ' Rows are sorted by start time across all people, and each row is compared only with
-            ' the row just before it. An overlap is caught only when the two adjacent rows belong
-            ' to the same person. Example: A 08-12, B 09-10, A 11-15 is not flagged, because the A
-            ' rows are not adjacent.
+            ' Rows are sorted by person and then by start time, so each person's rows are adjacent.
+            ' Each row is compared with the latest-ending earlier row of the same person, so
+            ' interleaved and nested assignments are flagged too.
             For Each fila In dt.Rows
 
                 If i = 0 Then
@@ -355,13 +354,15 @@ Public Class MxCl_Turno
                     If (FechaFin > Dt1) And (idPersona2 = idPersona) Then
                         'Se Trata de un turno traslapado ya que la fecha de inicio del el actual turno es menor a la fecha fin del turno anterior.
                         'Se le asigna el mismo folio de renglon
-                        htAsignacion.Add(Id, Id)
-                        htAsignacion.Add(fila("MX10_ID"), fila("MX10_ID"))
+                        htAsignacion(Id) = Id
+                        htAsignacion(fila("MX10_ID")) = fila("MX10_ID")
                     End If
-                    ' Carry this row's end, id and person forward as the previous row for the next
-                    ' pass.
-                    FechaFin = fila("mx10_FH4")
-                Id = CDbl(fila("MX10_ID"))
+                    ' Carry forward the latest end and its id for this person, and restart them
+                    ' when the person changes.
+                    If (idPersona2 <> idPersona) Or (CDate(fila("mx10_FH4")) > FechaFin) Then
+                        FechaFin = fila("mx10_FH4")
+                        Id = CDbl(fila("MX10_ID"))
+                    End If
                     idPersona = fila("MX01_ID")
 
                 End If
