@@ -99,7 +99,7 @@ Module MxFc_Calculos
 
                 ' Worked time is clock-out minus clock-in, less the break, each clamped at zero.
                 ' 08:00 to 17:00 with a 13:00 to 14:00 break gives 540 - 60 = 480.
-                Ln_Min_Diferencia = IIf((date_diferencia(Lo_Regs_Fh4, Lo_Regs_Fh1) > 0), date_diferencia(Lo_Regs_Fh4, Lo_Regs_Fh1), 0) - IIf((date_diferencia(Lo_Regs_Fh3, Lo_Regs_Fh2) > 0), date_diferencia(Lo_Regs_Fh3, Lo_Regs_Fh2), 0)
+                Ln_Min_Diferencia = IIf((date_diferencia(Lo_Regs_Fh4, Lo_Regs_Fh1) > 0), date_diferencia(Lo_Regs_Fh4, Lo_Regs_Fh1) - IIf((date_diferencia(Lo_Regs_Fh3, Lo_Regs_Fh2) > 0), date_diferencia(Lo_Regs_Fh3, Lo_Regs_Fh2), 0), 0)
                 ' When the shift has no break, absence counts only leaving before the shift end.
                 If IsNothing(Lo_Regs_Fh2_Turno) And IsNothing(Lo_Regs_Fh3_Turno) Then
                     Ln_Minutos_Ausente = IIf((date_diferencia(Lo_Regs_Fh4_Turno, Lo_Regs_Fh4) > 0), date_diferencia(Lo_Regs_Fh4_Turno, Lo_Regs_Fh4), 0)
