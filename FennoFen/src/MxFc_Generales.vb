@@ -17,10 +17,10 @@ Module MxFc_Generales
     '****************************************************************************
     Public Function Existe_Punto_Configurado(ByVal RutalArchivoXML As String) As Boolean
         ' If IDPUNTO is not a direct child of the root element, ExtraerValoresXML returns Nothing
-        ' and .Trim throws NullReferenceException. Only a present but blank element gives False.
+        ' and the result is False, the same as for a present but blank element.
         Dim valor_punto As String
         valor_punto = ExtraerValoresXML(RutalArchivoXML, "IDPUNTO")
-        If valor_punto.Trim = "" Then
+        If valor_punto Is Nothing OrElse valor_punto.Trim = "" Then
             Return False
         Else
             Return True
