@@ -21,7 +21,7 @@ Module MxFc_Zip
         Else
             RutaArchivoAComprimir = strRutaArchivoAComprimir
         End If
-        Dim zipInputStream As New ZipInputStream(File.OpenRead(RutaArchivoAComprimir))
+        Using zipInputStream As New ZipInputStream(File.OpenRead(RutaArchivoAComprimir))
         Dim theEntry As ZipEntry = zipInputStream.GetNextEntry()
         Dim data As Byte()
         While Not theEntry Is Nothing
@@ -39,6 +39,7 @@ Module MxFc_Zip
                 System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(TRutaDestino))
                 streamWriter = File.Create(TRutaDestino)
             End Try
+            Try
             ' VB array bounds are inclusive, so this buffer holds 2049 bytes.
             ReDim data(2048)
             Do
@@ -51,11 +52,14 @@ Module MxFc_Zip
                     Exit Do
                 End If
             Loop
-            streamWriter.Close()
+            Finally
+                streamWriter.Close()
+            End Try
             theEntry = zipInputStream.GetNextEntry()
         End While
 
         zipInputStream.Close()
+        End Using
 
         ' Copiar el archivo zip con extension ".descomprimido" para su uso en la comparacion de versiones
         If renombrar = True Then
@@ -90,9 +94,9 @@ Module MxFc_Zip
         ' elements. An empty file gives an upper bound of -1, an empty array. A file longer than
         ' Integer.MaxValue bytes overflows CInt.
         ReDim BytesData(CInt(FF - 1))
-        ' Opened with ReadWrite access, so a read-only file, or one another process holds for
-        ' writing, throws.
-        With New System.IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.ReadWrite)
+        ' Opened for reading only, sharing read and write, so a read-only file, or one another
+        ' process holds for writing, can still be read.
+        With New System.IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             .Read(BytesData, 0, BytesData.Length)
             .Close()
         End With
