@@ -445,7 +445,7 @@ Partial Public Class MxFr_Display
                 End If
             Else
                 ' Any other printer gets a raw text string, but only if its name matches an
-                ' installed printer exactly. Errors while sending are swallowed, and NombrePersona
+                ' installed printer exactly. Errors while sending are logged, and NombrePersona
                 ' is cleared only on this path.
                 If ValidaImpresora(Nombre_Impresora) Then 'Funcion que valida si la impresora esta instalada o existe en el computador
                     Try
@@ -465,6 +465,7 @@ Partial Public Class MxFr_Display
                         RawPrinterHelper.SendStringToPrinter(Nombre_Impresora, write)
                         NombrePersona = ""
                     Catch ex1 As Exception
+                        ObjConfXML.EscribirLog(DirLog, "Error al imprimir ticket: " & ex1.Message, 1)
                     End Try
                 End If
             End If
@@ -497,6 +498,7 @@ Partial Public Class MxFr_Display
         ' The fields are cleared so a later ticket cannot reuse this punch's values.
         VariableAux = ""
         ValorAux = ""
+        Fnt.Dispose()
         e.HasMorePages = False
     End Sub
 
@@ -589,12 +591,15 @@ Partial Public Class MxFr_Display
                     Dim cnBase As OleDb.OleDbConnection
                     cnBase = New OleDb.OleDbConnection(strCon)
                     cnBase.Open()
-                    Reinicio_Form()
+                    Try
+                        Reinicio_Form()
 
-                    ' Carga el Bloque Inicial.
-                    Bloque_Inicial(cnBase, False, 0)
-                    Activo_BloqueInicial = True
-                    cnBase.Close()
+                        ' Carga el Bloque Inicial.
+                        Bloque_Inicial(cnBase, False, 0)
+                        Activo_BloqueInicial = True
+                    Finally
+                        cnBase.Close()
+                    End Try
                     cnBase = Nothing
                 End If
             End If
@@ -637,6 +642,7 @@ Partial Public Class MxFr_Display
         If DateDiff(DateInterval.Second, Fecha_Activacion, FechaHoraReal()) >= IIf(Control_Activacion, lapso_Inactividad, lapso_Activacion) Then
             timer_Activacion.Enabled = False
             timer_Activacion.Close()
+            timer_Activacion = Nothing
             Apagate()
             Control_Activacion = True
         End If
@@ -710,6 +716,7 @@ Partial Public Class MxFr_Display
             End If
             cnx_SQL.Dispose()
             cnx_SQL = Nothing
+            obx_FrmMarcacion.Dispose()
             obx_FrmMarcacion = Nothing
         Else
             obx_FrmMarcacion.TopMost = True
