@@ -367,6 +367,7 @@ Partial Public Class MxFr_Display
                 Dim cnbasex As New OleDbConnection
                 cnbasex.ConnectionString = strCon
                 cnbasex.Open()
+                Try
 
                 Dim Objeventos As New MxCl_RegEventos(cnbasex)
                 ' All eight time slots get the same time, so the record is written as a full day
@@ -378,7 +379,9 @@ Partial Public Class MxFr_Display
                 Id_RegistroEvento = Identity(cnbasex, Nothing)
 
                 objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
+                Finally
                 cnbasex.Close()
+                End Try
 
                 ' Reset after queueing so the next mark on this screen does not reuse this
                 ' record's id.
