@@ -224,16 +224,16 @@ Partial Public Class MxFr_Display2
                     ' Both branches write the same record. Only a complete day triggers
                     ' calculos_Registros, so worked time is never calculated from a day with a
                     ' gap.
-                    If es_completo(Id_RegistroEvento, conn) Then
+                    If Id_RegistroEvento <> 0 AndAlso es_completo(Id_RegistroEvento, conn) Then
 
                         ObjRegEventos.agregar_RegEventos( _
                           Nothing, _
-                          objAsigna.MX00_IDCLIENTE, _
+                          CDbl(IIf(objAsigna.MX00_IDCLIENTE = 0, ObjConfXML.ExtraerValoresXML(FileConf, "IDCLIENTE"), objAsigna.MX00_IDCLIENTE)), _
                           objAsigna.MX04_ID, _
                           objPersonal.idSucursal, _
                           objPersonal.idEmpresa, _
                           objAsigna.mx10_ID, _
-                          objAsigna.MX01_Id, _
+                          IIf(objAsigna.MX01_Id = 0, objPersonal.IdPersonal, objAsigna.MX01_Id), _
                           Nothing, _
                           Nothing, _
                           Nothing, _
@@ -255,6 +255,7 @@ Partial Public Class MxFr_Display2
                           -1, _
                           "", _
                           ObjConfXML.IDPunto, Nothing, 0, 0)
+                        Id_RegistroEvento = Identity(conn, Nothing)
 
                         'Se Requiere el numero del registro actual
                         Call MxFc_Calculos.calculos_Registros(Id_RegistroEvento, CLng(objPersonal.idEmpresa), CLng(objPersonal.IdPersonal), conn)
@@ -267,12 +268,12 @@ Partial Public Class MxFr_Display2
                     Else
                         ObjRegEventos.agregar_RegEventos( _
                             Nothing, _
-                            objAsigna.MX00_IDCLIENTE, _
+                            CDbl(IIf(objAsigna.MX00_IDCLIENTE = 0, ObjConfXML.ExtraerValoresXML(FileConf, "IDCLIENTE"), objAsigna.MX00_IDCLIENTE)), _
                             objAsigna.MX04_ID, _
                             objPersonal.idSucursal, _
                             objPersonal.idEmpresa, _
                             objAsigna.mx10_ID, _
-                            objAsigna.MX01_Id, _
+                            IIf(objAsigna.MX01_Id = 0, objPersonal.IdPersonal, objAsigna.MX01_Id), _
                             Nothing, _
                             Nothing, _
                             Nothing, _
@@ -610,6 +611,7 @@ Partial Public Class MxFr_Display2
                 Dim conn As New System.Data.OleDb.OleDbConnection()
                 conn.ConnectionString = strCon
                 conn.Open()
+                Try
                 Dim ObjRegEventos As New MxCl_RegEventos(conn)
                 ' All eight time slots take the form field FechasHoras, not the FechaHora
                 ' parameter, so the form field must be set before this call.
@@ -648,7 +650,9 @@ Partial Public Class MxFr_Display2
                 ' connection closes.
                 Id_RegistroEvento = Identity(conn, Nothing)
                 objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
-                conn.Close()
+                Finally
+                    conn.Close()
+                End Try
 
                 Id_RegistroEvento = 0
                 Call Retorna_MSG("EE2") 'Indica que no esta asignado el Punto
