@@ -454,8 +454,8 @@ Partial Public Class MxFr_Display2
     End Function
 #Region "Obtiene Marca Cercana"
     ''' <summary>
-    ''' Dates are passed as strings and parsed with CDate. An empty or blank string skips that
-    ''' distance, leaving it at 0.
+    ''' Dates are passed as strings and parsed with CDate. An empty or blank lower bound leaves its
+    ''' distance at 0; an empty or blank upper bound makes its distance the largest value.
     ''' </summary>
     Private Function marcacion_Cercana(ByVal FechaMarcaInf As String, ByVal FechaMarcaSup As String, ByVal FechaMarca As String, Optional ByVal Min_Sensibilidad As Long = 0) As Decision_Marca
 
@@ -477,11 +477,12 @@ Partial Public Class MxFr_Display2
 
         If (((FechaMarcaSup.Trim = "") = False) And (FechaMarca.Trim = "") = False) Then
             Sup = DateDiff(DateInterval.Minute, CDate(FechaMarca), CDate(FechaMarcaSup))
+        ElseIf FechaMarcaSup.Trim = "" Then
+            Sup = Long.MaxValue
         End If
 
-        ' On a tie the lower punch wins. An empty bound leaves its distance at 0, so with an empty
-        ' upper bound and the punch after the lower one, Sup = 0 < inf and the upper punch is
-        ' chosen.
+        ' On a tie the lower punch wins. An empty upper bound makes Sup the largest value, so the
+        ' lower punch is chosen.
         If Sup >= inf Then
             ' A Min_Sensibilidad of 0 means no limit. Otherwise the nearer punch must be within
             ' that many minutes. With bounds 08:00 and 13:00, a punch at 08:20 and a sensitivity
