@@ -27,8 +27,8 @@ Public Class MxFr_MarcacionesDiarias
     ''' and exit times side by side.
     ''' </summary>
     Public Sub Cargar_Grilla()
+        Dim cnConexion As OleDb.OleDbConnection = Nothing
         Try
-            Dim cnConexion As OleDb.OleDbConnection
             Dim MyExcel As MxCl_Excel
             Dim tbDataTable As DataTable
             Dim dgTableStyleResumen As New System.Windows.Forms.DataGridTableStyle
@@ -41,7 +41,11 @@ Public Class MxFr_MarcacionesDiarias
             tbDataTable = New DataTable()
             ' The table is filled before the connection closes. After that it holds its own copy
             ' of the rows and needs no open connection.
-            tbDataTable = traer_datosExportarAccess(FechaHoraReal(), cnConexion, Nothing)
+            If LCase(cnConexion.Provider) = "sqloledb" Then
+                tbDataTable = traer_datosExportarSQL(FechaHoraReal(), cnConexion, Nothing)
+            Else
+                tbDataTable = traer_datosExportarAccess(FechaHoraReal(), cnConexion, Nothing)
+            End If
             cnConexion.Close()
             cnConexion.Dispose()
             cnConexion = Nothing
@@ -237,7 +241,9 @@ Public Class MxFr_MarcacionesDiarias
             tbDataTable.Dispose()
             tbDataTable = Nothing
         Catch exExc As Exception
-
+            MsgBox(exExc.Message, MsgBoxStyle.Exclamation)
+        Finally
+            If Not cnConexion Is Nothing Then cnConexion.Dispose()
         End Try
     End Sub
 
@@ -247,8 +253,8 @@ Public Class MxFr_MarcacionesDiarias
     ''' grid's data source.
     ''' </summary>
     Private Sub pbExportar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbExportar.Click
+        Dim cnConexion As OleDb.OleDbConnection = Nothing
         Try
-            Dim cnConexion As OleDb.OleDbConnection
             Dim MyExcel As MxCl_Excel
             Dim tbDataTable As DataTable
             Dim columna As DataColumn
@@ -281,12 +287,13 @@ Public Class MxFr_MarcacionesDiarias
                 ' second, with every part after the year padded to two digits. For example, month
                 ' 3, day 9 at 7:05:03 gives the suffix yyyy0309070503, and the fixed width keeps
                 ' the names in time order when sorted.
-                nombre_archivo = "reporte_diario_" & CStr(DatePart(DateInterval.Year, FechaHoraReal())) & _
-                    IIf(Trim(CStr(DatePart(DateInterval.Month, FechaHoraReal()))).Length = 1, "0" & CStr(DatePart(DateInterval.Month, FechaHoraReal())), CStr(DatePart(DateInterval.Month, FechaHoraReal()))) & _
-                    IIf(Trim(CStr(DatePart(DateInterval.Day, FechaHoraReal()))).Length = 1, "0" & CStr(DatePart(DateInterval.Day, FechaHoraReal())), CStr(DatePart(DateInterval.Day, FechaHoraReal()))) & _
-                    IIf(Trim(CStr(DatePart(DateInterval.Hour, FechaHoraReal()))).Length = 1, "0" & CStr(DatePart(DateInterval.Hour, FechaHoraReal())), CStr(DatePart(DateInterval.Hour, FechaHoraReal()))) & _
-                    IIf(Trim(CStr(DatePart(DateInterval.Minute, FechaHoraReal()))).Length = 1, "0" & CStr(DatePart(DateInterval.Minute, FechaHoraReal())), CStr(DatePart(DateInterval.Minute, FechaHoraReal()))) & _
-                    IIf(Trim(CStr(DatePart(DateInterval.Second, FechaHoraReal()))).Length = 1, "0" & CStr(DatePart(DateInterval.Second, FechaHoraReal())), CStr(DatePart(DateInterval.Second, FechaHoraReal())))
+                Dim dtFechaArchivo As Date = FechaHoraReal()
+                nombre_archivo = "reporte_diario_" & CStr(DatePart(DateInterval.Year, dtFechaArchivo)) & _
+                    IIf(Trim(CStr(DatePart(DateInterval.Month, dtFechaArchivo))).Length = 1, "0" & CStr(DatePart(DateInterval.Month, dtFechaArchivo)), CStr(DatePart(DateInterval.Month, dtFechaArchivo))) & _
+                    IIf(Trim(CStr(DatePart(DateInterval.Day, dtFechaArchivo))).Length = 1, "0" & CStr(DatePart(DateInterval.Day, dtFechaArchivo)), CStr(DatePart(DateInterval.Day, dtFechaArchivo))) & _
+                    IIf(Trim(CStr(DatePart(DateInterval.Hour, dtFechaArchivo))).Length = 1, "0" & CStr(DatePart(DateInterval.Hour, dtFechaArchivo)), CStr(DatePart(DateInterval.Hour, dtFechaArchivo))) & _
+                    IIf(Trim(CStr(DatePart(DateInterval.Minute, dtFechaArchivo))).Length = 1, "0" & CStr(DatePart(DateInterval.Minute, dtFechaArchivo)), CStr(DatePart(DateInterval.Minute, dtFechaArchivo))) & _
+                    IIf(Trim(CStr(DatePart(DateInterval.Second, dtFechaArchivo))).Length = 1, "0" & CStr(DatePart(DateInterval.Second, dtFechaArchivo)), CStr(DatePart(DateInterval.Second, dtFechaArchivo)))
 
                 MyExcel = New MxCl_Excel
                 arColums = New ArrayList
@@ -316,7 +323,9 @@ Public Class MxFr_MarcacionesDiarias
                 MyExcel = Nothing
             End If
         Catch exExc As Exception
-
+            MsgBox(exExc.Message, MsgBoxStyle.Exclamation)
+        Finally
+            If Not cnConexion Is Nothing Then cnConexion.Dispose()
         End Try
 
     End Sub
