@@ -23,15 +23,15 @@ Partial Public Class MxFr_MarcacionesDiarias2
     ''' Builds the grid's column layout and fills it with the current day's records. The export
     ''' handler reads this layout back, so the columns listed here decide which fields reach the
     ''' spreadsheet and under which headers. Any failure, including opening the connection or
-    ''' running the query, ends in the empty Catch and leaves the grid blank with no message.
+    ''' running the query, ends in the Catch, which shows the error and leaves the grid blank.
     ''' </summary>
     Public Sub Cargar_Grilla()
         ' The style's MappingName is left unset. The export handler finds this style again by that
         ' same unset name, so setting one here would break that lookup.
         Dim miestilo As New DataGridTableStyle
         Dim miestilocol As DataGridTextBoxColumn
+        Dim ConeccionAccess As New OleDbConnection
         Try
-            Dim ConeccionAccess As New OleDbConnection
 
             ConeccionAccess.ConnectionString = strCon
             ConeccionAccess.Open()
@@ -39,9 +39,13 @@ Partial Public Class MxFr_MarcacionesDiarias2
             Dim Marcas_Dia As DataTable
 
             Marcas_Dia = New DataTable
-            ' This always uses the Access query whatever the provider is, while the export handler
-            ' chooses its query by provider.
-            Marcas_Dia = traer_datosExportarAccess(FechaHoraReal, ConeccionAccess, Nothing)
+            ' The query is chosen by provider, the same way the export handler chooses it.
+            Select Case LCase(ConeccionAccess.Provider)
+                Case "sqloledb"
+                    Marcas_Dia = traer_datosExportarSQL(FechaHoraReal, ConeccionAccess, Nothing)
+                Case Else
+                    Marcas_Dia = traer_datosExportarAccess(FechaHoraReal, ConeccionAccess, Nothing)
+            End Select
 
 
             ConeccionAccess.Close()
@@ -202,7 +206,7 @@ Partial Public Class MxFr_MarcacionesDiarias2
 
 
             ' Adding a second style with the same unset MappingName throws. If Cargar_Grilla runs
-            ' twice, that error is swallowed by the Catch.
+            ' twice, that error is reported by the Catch.
             Me.dtgMarcaciones.TableStyles.Add(miestilo)
             Me.dtgMarcaciones.DataSource = Marcas_Dia
             Me.dtgMarcaciones.ColumnHeadersVisible = True
@@ -213,7 +217,9 @@ Partial Public Class MxFr_MarcacionesDiarias2
             Marcas_Dia.Dispose()
             Marcas_Dia = Nothing
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
+        Finally
+            If ConeccionAccess IsNot Nothing Then ConeccionAccess.Dispose()
         End Try
     End Sub
     Private Sub MxFr_MarcacionesDiarias2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -299,8 +305,8 @@ Partial Public Class MxFr_MarcacionesDiarias2
     End Sub
 
     Private Sub pbExportar_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbExportar.Click
+        Dim ConeccionAccess As New OleDbConnection
         Try
-            Dim ConeccionAccess As New OleDbConnection
             ConeccionAccess.ConnectionString = strCon
             ConeccionAccess.Open()
             Dim Display_Marcaciones_Dia As DataTable
@@ -375,7 +381,9 @@ Partial Public Class MxFr_MarcacionesDiarias2
 
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
+        Finally
+            If ConeccionAccess IsNot Nothing Then ConeccionAccess.Dispose()
         End Try
     End Sub
 
