@@ -130,7 +130,7 @@ Public Class MxFr_Tickets
 
         ' Choosing Yes requires a real printer. Returning False keeps the form open without
         ' saving.
-        If rbnsi.Checked = True And ddlImpresora.SelectedIndex = 0 Then
+        If rbnsi.Checked = True And ddlImpresora.SelectedIndex <= 0 Then
             MsgBox("Error - Olvido Seleccionar la Impresora", MsgBoxStyle.Critical, )
             intRes = False
 
