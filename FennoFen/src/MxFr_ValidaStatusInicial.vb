@@ -38,6 +38,10 @@ Public Class MxFr_ValidaStatusInicial
 
 #End Region
 
+    <System.Runtime.InteropServices.DllImport("user32.dll")> _
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
     ''' <summary>
     ''' The form never shows itself: it is hidden and fully transparent, and only the tray icons are
     ''' visible. Both timers tick every 500 ms.
@@ -73,7 +77,7 @@ Public Class MxFr_ValidaStatusInicial
         ' While PassCliente is Nothing, the icon does not animate and the disconnected reader icon
         ' is shown instead.
         If PassCliente IsNot Nothing Then
-            If Iterator = imgIconos.Images.Count - 1 Then
+            If Iterator >= imgIconos.Images.Count Then
                 Iterator = 0
             End If
             Dim bm As Bitmap = New Bitmap(imgIconos.Images.Item(Iterator).Width, imgIconos.Images.Item(Iterator).Height)
@@ -81,7 +85,16 @@ Public Class MxFr_ValidaStatusInicial
             g.InterpolationMode = Drawing2D.InterpolationMode.High
             g.DrawImage(imgIconos.Images.Item(Iterator), 0, 0, imgIconos.Images.Item(Iterator).Width, imgIconos.Images.Item(Iterator).Height)
             g.Flush()
-            ni_conexion.Icon = System.Drawing.Icon.FromHandle(bm.GetHicon())
+            Dim hIcono As IntPtr = bm.GetHicon()
+            Dim icoTemp As Icon = System.Drawing.Icon.FromHandle(hIcono)
+            Dim icoAnterior As Icon = ni_conexion.Icon
+            ni_conexion.Icon = CType(icoTemp.Clone(), Icon)
+            icoTemp.Dispose()
+            ' DestroyIcon is Windows' own (user32); Mono has no such entry point.
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcono)
+            If icoAnterior IsNot Nothing Then icoAnterior.Dispose()
+            g.Dispose()
+            bm.Dispose()
             ni_conexion.Visible = True
             Nf_Plug.Visible = False
             Iterator += 1
@@ -123,6 +136,8 @@ Public Class MxFr_ValidaStatusInicial
         If Salir = False Then
             e.Cancel = True
         Else
+            TMR_Icono.Stop()
+            TMR_Icono.Close()
             ni_conexion.Visible = False
             Nf_Plug.Visible = False
         End If
@@ -137,6 +152,7 @@ Public Class MxFr_ValidaStatusInicial
         Dim MenError As String = ""
 
         'Despliega estatus de conexión con colores
+        Password = PassCliente
         Dim objUpdatePHP As New MxUpdateBioSign.MxFc_Update(Id_Punto, Password)
         'Se deshabilita validaciones
         TMR_Validador2.Stop()
@@ -177,6 +193,7 @@ Public Class MxFr_ValidaStatusInicial
                 TMR_Validador2.Start()
             End If
         Catch ex As Exception
+            If Not bStatus Then TMR_Validador2.Start()
         End Try
         
     End Sub
