@@ -31,6 +31,11 @@ Public Class MxFr_ValidarStatus
     'Variable para cambio de imagen al mismo
     Private Iterator As Integer = 0
     Private Salir As Boolean = False
+    Private hIconoAnterior As IntPtr = IntPtr.Zero
+
+    <System.Runtime.InteropServices.DllImport("user32.dll")> _
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
 
 #Region "Componentes"
 #End Region
@@ -123,7 +128,13 @@ Public Class MxFr_ValidarStatus
         g.InterpolationMode = Drawing2D.InterpolationMode.High
         g.DrawImage(imgIconos.Images.Item(Iterator), 0, 0, imgIconos.Images.Item(Iterator).Width, imgIconos.Images.Item(Iterator).Height)
         g.Flush()
-        ni_conexion.Icon = System.Drawing.Icon.FromHandle(bm.GetHicon())
+        Dim hIcono As IntPtr = bm.GetHicon()
+        ni_conexion.Icon = System.Drawing.Icon.FromHandle(hIcono)
+        ' DestroyIcon is Windows' own (user32); Mono has no such entry point.
+        If hIconoAnterior <> IntPtr.Zero And Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIconoAnterior)
+        hIconoAnterior = hIcono
+        g.Dispose()
+        bm.Dispose()
         ni_conexion.Visible = True
         Iterator += 1
     End Sub
