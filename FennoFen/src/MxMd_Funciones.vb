@@ -114,6 +114,7 @@ Module MxMd_Funciones
             End If
         Catch ex As Exception 'Si hubo problemas en la consulta
             Doc.EscribirLog(Mx_Def_Generales.DirLog, "ERROR ocurrio un problema en la consulta de regevent en access", 1)
+            Doc.EscribirLog(Mx_Def_Generales.DirLog, ex.Message, 1)
             Doc.EscribirLog(Mx_Def_Generales.DirLog, "**************************************************", 1)
         End Try
         CnBase.Close()
