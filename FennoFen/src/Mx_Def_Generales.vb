@@ -185,18 +185,19 @@ Module Mx_Def_Generales
         Dim NodoNuevo As XmlElement = xmlDoc.CreateElement(kEY)
         xmlDoc.Load(RutaArchivoXML)
         appSettings = xmlDoc.DocumentElement.ChildNodes
-        ' For each existing element named kEY, a new element holding "0" is appended and the file
-        ' is saved. NodoNuevo is always created empty, so it always gets "0".
+        ' The first existing element named kEY is replaced by a new element holding "0" and the
+        ' file is saved. NodoNuevo is always created empty, so it always gets "0".
         For Each folderNode In appSettings
             '01
             If folderNode.Name = kEY Then
                 If NodoNuevo.InnerText = "" Then
                     NodoNuevo.InnerText = "0"
                 End If
-                xmlDoc.DocumentElement.AppendChild(NodoNuevo)
+                xmlDoc.DocumentElement.ReplaceChild(NodoNuevo, folderNode)
                 xmlDoc.Save(RutaArchivoXML)
                 '0.21
                 File.SetAttributes(RutaArchivoXML, FileAttributes.ReadOnly)
+                Exit For
             End If
         Next
     End Function
@@ -295,6 +296,8 @@ Module Mx_Def_Generales
                     XMLConf.EscribirLog(DirLog, "------------------------------------------------------", 1)
                     XMLConf.EscribirLog(DirLog, "Error en la Deteccion Hibernacion ", 1)
                     XMLConf.EscribirLog(DirLog, "No se reinicio Aplicacion", 1)
+                    THoraControl.Start()
+                    oProcesos.EncenderTimer()
                 End Try
             End If
             ' Refreshed on every tick, including after a detected gap, so one suspension is
@@ -316,6 +319,7 @@ Module Mx_Def_Generales
                 ' The schedule is cleared before the restart so it cannot fire again. The Catch
                 ' block clears it again and turns both timers back on, so the client keeps running
                 ' if the launch fails.
+                Dim FechaProgramadaReinicio As Date = FechaHoraReinicio
                 FechaHoraReinicio = Nothing
                 ValidaFechaHoraReinicio = False
 
@@ -326,7 +330,7 @@ Module Mx_Def_Generales
                 Catch ex As Exception
                     XMLConf.EscribirLog(DirLog, "------------------------------------------------------", 1) 'CODIGO NUEVO SE AGREGO DIM 
                     XMLConf.EscribirLog(DirLog, "Error en el reinicio Remoto ", 1)
-                    XMLConf.EscribirLog(DirLog, "Hora Programada Reinicio: " & FechaHoraReinicio, 1)
+                    XMLConf.EscribirLog(DirLog, "Hora Programada Reinicio: " & FechaProgramadaReinicio, 1)
                     XMLConf.EscribirLog(DirLog, "Hora Aplicación         : " & FechaHoraReal(), 1)
                     XMLConf.EscribirLog(DirLog, "No se Reinicio Aplicación", 1)
                     FechaHoraReinicio = Nothing
