@@ -537,6 +537,7 @@ Partial Public Class MxFr_Display2
                         ' leave it set.
                         NombrePersona = ""
                     Catch ex As Exception
+                        ObjTickets.EscribirLog(DirLog, "Error al imprimir ticket: " & ex.Message, 1)
                     End Try
 
                 End If
@@ -574,6 +575,7 @@ Partial Public Class MxFr_Display2
 
         VariableAux = ""
         ValorAux = ""
+        LaFuente.Dispose()
 
         e.HasMorePages = False
     End Sub
@@ -666,10 +668,13 @@ Partial Public Class MxFr_Display2
                 If Not Activo_BloqueInicial Then
                     Dim CnBase As New OleDbConnection(strCon)
                     CnBase.Open()
-                    Reinicio_Form()
-                    Bloque_Inicial(CnBase, False, 0)
-                    Activo_BloqueInicial = True
-                    CnBase.Close()
+                    Try
+                        Reinicio_Form()
+                        Bloque_Inicial(CnBase, False, 0)
+                        Activo_BloqueInicial = True
+                    Finally
+                        CnBase.Close()
+                    End Try
                     CnBase = Nothing
                 End If
             End If
@@ -717,6 +722,7 @@ Partial Public Class MxFr_Display2
         If DateDiff(DateInterval.Second, Fecha_Activacion, FechaHoraReal) >= IIf(Control_Activacion = True, lapso_Inactividad, lapso_Activacion) Then 'si han pasado n segundos
             timer_Activacion.Enabled = False 'apago el timer
             timer_Activacion.Close()
+            timer_Activacion = Nothing
             Apagate()
             Control_Activacion = True
 
@@ -840,6 +846,7 @@ Partial Public Class MxFr_Display2
             End If
             CnBase.Dispose()
             CnBase = Nothing
+            obx_FrmMarcacion.Dispose()
             obx_FrmMarcacion = Nothing
         Else
             obx_FrmMarcacion.TopMost = True
