@@ -522,15 +522,17 @@ Partial Public Class MxFr_Display
 
         valor_retorno = Decision_Marca.Marcacion_Nula
 
-        ' A blank date leaves its distance at 0. With FechaMarcaSup blank, a punch after
-        ' FechaMarcaInf therefore resolves to Superior. Non-blank strings are converted to
-        ' Date by CType using the current culture.
+        ' A blank lower date leaves its distance at 0; a blank FechaMarcaSup makes its distance
+        ' the largest value, so the punch resolves to Inferior. Non-blank strings are converted
+        ' to Date by CType using the current culture.
         If Not FechaMarcaInf.Trim = "" And Not FechaMarca.Trim = "" Then
             dif_marca_menor = DateDiff(DateInterval.Minute, CType(FechaMarcaInf, Date), CType(FechaMarca, Date))
         End If
 
         If Not FechaMarcaSup.Trim = "" And Not FechaMarca.Trim = "" Then
             dif_marca_superior = DateDiff(DateInterval.Minute, CType(FechaMarca, Date), CType(FechaMarcaSup, Date))
+        ElseIf FechaMarcaSup.Trim = "" Then
+            dif_marca_superior = Long.MaxValue
         End If
 
         ' Ties go to the lower punch. Min_Sensibilidad 0 means no limit; otherwise the chosen
