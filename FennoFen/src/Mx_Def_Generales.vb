@@ -653,10 +653,9 @@ Module Mx_Def_Generales
                 If FlagRota = True Then
                     sw.WriteLine(Now.ToString & ": " & "Se ha rotado el Archivo de Log Automaticamente")
                 End If
-                ' An Evento starting with "-" is written as a fixed separator line. An empty
-                ' Evento makes Substring throw, and the empty Catch discards it, so logging never
-                ' raises an error to the caller.
-                If Evento.Substring(0, 1) <> "-" Then
+                ' An Evento starting with "-" is written as a fixed separator line. Any error is
+                ' discarded by the empty Catch, so logging never raises an error to the caller.
+                If Not Evento.StartsWith("-") Then
                     sw.WriteLine(Now.ToString & ": " & Evento)
                 Else
                     sw.WriteLine(Now.ToString & ": " & "-----------------------------------------------------------------------")

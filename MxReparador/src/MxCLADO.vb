@@ -252,9 +252,8 @@ Public Class MxCl_Log
                 Directory.CreateDirectory(Ruta_Log)
                 W = File.AppendText(ArchivoLog)
                 If Borrado Then W.WriteLine(Now.ToString & ": " & "Se ha rotado el Archivo de Log Automaticamente")
-                ' An empty Evento makes Substring throw, so nothing is written and the Catch
-                ' below swallows it. A text that starts with "-" writes only a separator line.
-                If Evento.Substring(0, 1) <> "-" Then
+                ' A text that starts with "-" writes only a separator line.
+                If Not Evento.StartsWith("-") Then
                     W.WriteLine(Now.ToString & ": " & Evento)
                 Else
                     W.WriteLine(Now.ToString & ": " & "-----------------------------------------------------------------------")
