@@ -142,8 +142,9 @@ Partial Public Class MxFr_Display
                 Case "AC"
                     ' Completeness is read before the exit is written. The follow-up calculations
                     ' run only when es_completo is True.
-                    If es_completo(Id_RegistroEvento, cnbase) Then
-                        Objeventos.agregar_RegEventos(0, objAsigna.MX00_IDCLIENTE, objAsigna.MX04_ID, objPersonal.idSucursal, objPersonal.idEmpresa, objAsigna.mx10_ID, objAsigna.MX01_Id, Nothing, Nothing, Nothing, FechasHoras, Nothing, Nothing, Nothing, FechasHoras, swHrsColacI, swHrsColacT, swHrsExtraI, swHrsExtraT, 0, 0, 0, 0, 0, "", -1, "", ObjConfXML.IDPunto, Nothing, 0, 0)
+                    If Id_RegistroEvento <> 0 AndAlso es_completo(Id_RegistroEvento, cnbase) Then
+                        Objeventos.agregar_RegEventos(0, CDbl(IIf(objAsigna.MX00_IDCLIENTE = 0, ObjConfXML.ExtraerValoresXML(FileConf, "IDCLIENTE"), objAsigna.MX00_IDCLIENTE)), objAsigna.MX04_ID, objPersonal.idSucursal, objPersonal.idEmpresa, objAsigna.mx10_ID, CDbl(IIf(objAsigna.MX01_Id = 0, objPersonal.IdPersonal, objAsigna.MX01_Id)), Nothing, Nothing, Nothing, FechasHoras, Nothing, Nothing, Nothing, FechasHoras, swHrsColacI, swHrsColacT, swHrsExtraI, swHrsExtraT, 0, 0, 0, 0, 0, "", -1, "", ObjConfXML.IDPunto, Nothing, 0, 0)
+                        Id_RegistroEvento = Identity(cnbase, Nothing)
                         MxFc_Calculos.calculos_Registros(Id_RegistroEvento, objPersonal.idEmpresa, objPersonal.IdPersonal, cnbase)
                         Id_PersonaMarca = IdPersona
                         objLeerConfXML.EscribirLog(DirLog, "-", 1)
@@ -151,7 +152,7 @@ Partial Public Class MxFr_Display
                         objLeerConfXML.EscribirLog(DirLog, "Marcacion de Salida : " & FechasHoras.ToString, 1)
 
                     Else
-                        Objeventos.agregar_RegEventos(0, objAsigna.MX00_IDCLIENTE, objAsigna.MX04_ID, objPersonal.idSucursal, objPersonal.idEmpresa, objAsigna.mx10_ID, objAsigna.MX01_Id, Nothing, Nothing, Nothing, FechasHoras, Nothing, Nothing, Nothing, FechasHoras, swHrsColacI, swHrsColacT, swHrsExtraI, swHrsExtraT, 0, 0, 0, 0, 0, "", -1, "", ObjConfXML.IDPunto, Nothing, 0, 0)
+                        Objeventos.agregar_RegEventos(0, CDbl(IIf(objAsigna.MX00_IDCLIENTE = 0, ObjConfXML.ExtraerValoresXML(FileConf, "IDCLIENTE"), objAsigna.MX00_IDCLIENTE)), objAsigna.MX04_ID, objPersonal.idSucursal, objPersonal.idEmpresa, objAsigna.mx10_ID, CDbl(IIf(objAsigna.MX01_Id = 0, objPersonal.IdPersonal, objAsigna.MX01_Id)), Nothing, Nothing, Nothing, FechasHoras, Nothing, Nothing, Nothing, FechasHoras, swHrsColacI, swHrsColacT, swHrsExtraI, swHrsExtraT, 0, 0, 0, 0, 0, "", -1, "", ObjConfXML.IDPunto, Nothing, 0, 0)
 
                         Id_PersonaMarca = IdPersona
                         objLeerConfXML.EscribirLog(DirLog, "-", 1)
