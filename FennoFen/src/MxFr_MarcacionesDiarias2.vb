@@ -219,7 +219,7 @@ Partial Public Class MxFr_MarcacionesDiarias2
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         Finally
-            If ConeccionAccess IsNot Nothing Then ConeccionAccess.Dispose()
+            ConeccionAccess.Dispose()
         End Try
     End Sub
     Private Sub MxFr_MarcacionesDiarias2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -383,7 +383,7 @@ Partial Public Class MxFr_MarcacionesDiarias2
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         Finally
-            If ConeccionAccess IsNot Nothing Then ConeccionAccess.Dispose()
+            ConeccionAccess.Dispose()
         End Try
     End Sub
 
