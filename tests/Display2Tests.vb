@@ -20,6 +20,7 @@ Public Class Display2Tests
             Marcar(t, "111111111")
             StringAssert.Contains("entrada al Turno", Mensaje(t, desde))
             Assert.IsTrue(Hasta(Function() Not IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)), 20))
+            SalidaAColacionTrasLaEntrada_SeRechaza(t)
         Finally
             t.Detener()
             xvfb.Kill()

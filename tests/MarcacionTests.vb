@@ -249,6 +249,11 @@ Public Class MarcacionTests
         Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=68").Rows.Count)
     End Sub
 
+    <Test, Order(20)>
+    Public Sub SalidaAColacion_DosMinutosTrasLaEntrada_SeRechaza()
+        SalidaAColacionTrasLaEntrada_SeRechaza(t)
+    End Sub
+
     ''' <summary>A day at one running terminal: every use of its tray icon (marks of several people, a
     ''' wrong RUT, a key, a blocked person, verification from the menu): each of eight uses opens its window.</summary>
     <Test, Order(16)>

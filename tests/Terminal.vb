@@ -238,4 +238,16 @@ Public Module Usuario
                      9000 + persona, persona, Today, Now.AddMinutes(minutos(0)), Now.AddMinutes(minutos(1)), Now.AddMinutes(minutos(2)), Now.AddMinutes(minutos(3)), Now)
         End If
     End Sub
+
+    ''' <summary>Luis, his entry two minutes ago, marks in his lunch-out window alone: the lunch out
+    ''' is checked against his entry, so it is refused as a repeat and his lunch out stays empty.</summary>
+    Public Sub SalidaAColacionTrasLaEntrada_SeRechaza(ByVal t As Terminal)
+        Turno(t, 2, -600, 0, 250, 600)
+        Ejecutar(t.Base, "INSERT INTO MX13_REG_EVENTO (MX00_IDCLIENTE, MX04_IDTURNO, MX07_IDSUCURSAL, MX06_IDEMPRESA, MX10_ASIGTURNO, MX01_ID, MX13_FH1, MX13_FH1_REAL, MX13_FH1_TURNO, MX13_FH2_TURNO, MX13_FH3_TURNO, MX13_FH4_TURNO, MX13_REGCERRADO, MX05_ID, FECHAACTUALIZACION) VALUES (1, 1, 10, 1, 9002, 2, ?, ?, ?, ?, ?, ?, 0, 101, ?)",
+                 Now.AddMinutes(-2), Now.AddMinutes(-2), Now.AddMinutes(-600), Now, Now.AddMinutes(250), Now.AddMinutes(600), Now)
+        Dim desde As Integer = t.Log.Length
+        Marcar(t, "123456785", "1234")
+        StringAssert.Contains("2 marcaciones tan seguidas", Mensaje(t, desde))
+        Assert.IsTrue(IsDBNull(Consultar(t.Base, "SELECT MX13_FH2 FROM MX13_REG_EVENTO WHERE MX01_ID=2").Rows(0)(0)))
+    End Sub
 End Module

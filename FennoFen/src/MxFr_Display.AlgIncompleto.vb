@@ -617,7 +617,7 @@ Partial Public Class MxFr_Display
 
                            If proceso_decisionSecuencia(objUltReg.Rows(0), "mx13_fh2") = False Then
 
-                              If esta_dentro_marcacion(objUltReg.Rows(0), "mx13_fh3", FechadeMarca, Lapso_EntreMarcaciones) Then
+                              If esta_dentro_marcacion(objUltReg.Rows(0), "mx13_fh2", FechadeMarca, Lapso_EntreMarcaciones) Then
 
                                  objRegistro.Fecha_Server = FechasHoras
                                  objRegistro.FechaHoraServer = FechaHoraServer

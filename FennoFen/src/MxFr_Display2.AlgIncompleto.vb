@@ -466,7 +466,7 @@ Partial Public Class MxFr_Display2
                                 ' debe marcar SALIDA COLACION
                                 If IsDBNull(objUltReg.Rows(0)("mx13_fh2")) Then
                                     If Not proceso_decisionSecuencia(objUltReg.Rows(0), "mx13_fh2") Then
-                                        If esta_dentro_marcacion(objUltReg.Rows(0), "mx13_fh3", FechadeMarca, Lapso_EntreMarcaciones) Then
+                                        If esta_dentro_marcacion(objUltReg.Rows(0), "mx13_fh2", FechadeMarca, Lapso_EntreMarcaciones) Then
                                             objRegistro.Fecha_Server = FechasHoras
                                             objRegistro.FechaHoraServer = FechaHoraServer
                                             objRegistro.agregar_RegEventos(Id_RegistroEvento, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, FechadeMarca, Nothing, Nothing, Nothing, FechadeMarca, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0, 0, 0, 0, -1, "", -1, "", oConfDisplay.IDPunto, Nothing, 0, 0)
