@@ -336,7 +336,7 @@ Public Class MxCl_AsignacionTurnos
             Dim REG As New MxCl_RegEventos(cnBase)
             'Actualiza el tnro de persona con su asignado
             mx10_ID = CnvRes_Turnps.Rows(0).Item("MX10_ID")
-            MX04_ID = CnvRes_Turnps.Rows(0).Item("MX04_ID")
+            MX04_ID = IIf(IsDBNull(CnvRes_Turnps.Rows(0).Item("MX04_ID")), 0, CnvRes_Turnps.Rows(0).Item("MX04_ID"))
             mx10_FH1 = IIf(IsDBNull(CnvRes_Turnps.Rows(0).Item("mx10_FH1")), Nothing, CnvRes_Turnps.Rows(0).Item("mx10_FH1"))
             mx10_FH2 = IIf(IsDBNull(CnvRes_Turnps.Rows(0).Item("mx10_FH2")), Nothing, CnvRes_Turnps.Rows(0).Item("mx10_FH2"))
             mx10_FH3 = IIf(IsDBNull(CnvRes_Turnps.Rows(0).Item("mx10_FH3")), Nothing, CnvRes_Turnps.Rows(0).Item("mx10_FH3"))
