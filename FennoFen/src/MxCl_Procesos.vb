@@ -851,13 +851,13 @@ Public Class MxCl_Procesos
         Dim Id_Reg_evento As Long = 0
 
         If Cola_MiniHilo.Count > 0 Then
-            While Cola_MiniHilo.Count > 0
+            For Vuelta As Integer = 1 To Cola_MiniHilo.Count
                 Id_Reg_evento = CLng(Cola_MiniHilo.Dequeue)
                 'Traemos informacion del registro y si no existe agregramos al queue
                 If existe_IdServidor(Id_Reg_evento, ConexionBD) = False Then
                     Call Cola_MiniHilo.Enqueue(Id_Reg_evento)
                 End If
-            End While
+            Next
             'Se hizo alguna conciliaxion
             Conciliar_MiniHilo = True
         End If
