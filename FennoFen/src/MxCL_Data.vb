@@ -395,11 +395,9 @@ Imports Microsoft.Data
             ' *************************************************************************
             resp3 = CMD_Guardar3.ExecuteNonQuery
 
-            ' A count above zero only means the destination held rows before. When it was
-            ' already empty, the Else branch issues the DELETE again and gets zero, then once
-            ' more at the next level. An initially empty destination therefore ends in False
-            ' with nothing copied.
-            If resp3 > 0 Then
+            ' The DELETE throws when it fails, so any count, zero for a destination that was
+            ' already empty, means the destination is empty and the copy runs.
+            If resp3 >= 0 Then
 
                 ' [BDOrigen].[TablaOrigen] reads from another database through the same
                 ' connection, while TablaDestino is resolved in the connection's current
@@ -616,8 +614,8 @@ Imports Microsoft.Data
         Catch ex As Exception
 
             ' On any exception, the destination is emptied again with up to three DELETE
-            ' attempts. The method returns True only when the first of these removes rows.
-            ' Exceptions raised here reach the caller.
+            ' attempts. When the first of these removes rows, the copy runs once more and its
+            ' count decides the result. Exceptions raised here reach the caller.
             Dim sql1 As String = "DELETE  from [" & TablaDestino & "] "
             Dim sql As String = "INSERT INTO [" & TablaDestino & "] SELECT * from [" & BDOrigen & "].[" & TablaOrigen & "]"
             Dim CMD_Guardar As OleDbCommand
@@ -633,7 +631,7 @@ Imports Microsoft.Data
             If resp3 > 0 Then
 
                 CMD_Guardar = New OleDbCommand(sql, Coneccion)
-                Return True
+                Return CMD_Guardar.ExecuteNonQuery > 0
 
             Else
                 CMD_Guardar3 = New OleDbCommand(sql1, Coneccion)
@@ -837,10 +835,10 @@ Imports Microsoft.Data
 
         Catch ex As Exception
 
-            ' On any exception, the copy runs once more without a delete first. Rows still in
-            ' the destination stay, and the new ones are added to them. If that inserts
-            ' nothing, the destination is emptied and copied again. Exceptions inside this
-            ' Catch reach the caller.
+            ' On any exception, the destination is emptied and the copy runs once more, so rows
+            ' left in it are not copied twice. If that inserts nothing, the destination is
+            ' emptied and copied again. Exceptions inside this Catch reach the caller.
+            Call New OleDbCommand("DELETE  from [" & TablaDestino & "] ", Coneccion).ExecuteNonQuery()
             CMD_Guardar = New OleDbCommand(sql, Coneccion)
 
             resp = CMD_Guardar.ExecuteNonQuery
