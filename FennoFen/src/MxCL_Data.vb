@@ -1111,8 +1111,9 @@ Imports Microsoft.Data
 
 
 
-            ' On any exception, the copy runs without a prior delete, so it appends to
-            ' whatever the destination still holds.
+            ' On any exception, the destination is emptied before the copy runs again, so rows
+            ' left in it are not copied twice.
+            Call New OleDbCommand("DELETE  from [" & TablaDestino & "] ", Coneccion).ExecuteNonQuery()
             Dim sql As String = "INSERT INTO [" & TablaDestino & "] SELECT * from [" & BDOrigen & "].[" & TablaOrigen & "]"
             Dim CMD_Guardar As New OleDbCommand(sql, Coneccion)
 
