@@ -21,6 +21,12 @@ Public Class Display2Tests
             StringAssert.Contains("entrada al Turno", Mensaje(t, desde))
             Assert.IsTrue(Hasta(Function() Not IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)), 20))
             SalidaAColacionTrasLaEntrada_SeRechaza(t)
+            ' Outside her windows with no button pressed, the automatic entry goes up at once too.
+            Turno(t, 1, -540, -300, -240, -10)
+            desde = t.Log.Length
+            Marcar(t, "111111111")
+            StringAssert.Contains("entrada al Turno", Mensaje(t, desde, 120))
+            Assert.IsTrue(Hasta(Function() Not IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=1").Rows(0)(0)), 20))
         Finally
             t.Detener()
             xvfb.Kill()

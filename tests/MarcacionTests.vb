@@ -172,6 +172,8 @@ Public Class MarcacionTests
         Assert.AreEqual(0, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=67").Rows.Count)
         StringAssert.Contains("entrada al Turno", Mensaje(t, desde, 60))
         Assert.AreEqual(1, Consultar(t.Base, "SELECT * FROM MX13_REG_EVENTO WHERE MX01_ID=67").Rows.Count)
+        ' The automatic mark goes up at once, as the button's does.
+        Assert.IsTrue(Hasta(Function() Not IsDBNull(Consultar(t.Base, "SELECT ID_SERVIDOR FROM MX13_REG_EVENTO WHERE MX01_ID=67").Rows(0)(0)), 20))
     End Sub
 
     ''' <summary>Job 5: key marking from the menu, in MxFr_MarcacionClave.</summary>

@@ -87,6 +87,8 @@ Partial Public Class MxFr_Display
                                                              Nothing, Nothing, Nothing,
                                                              mx10_FH1, mx10_FH2, mx10_FH3, mx10_FH4,
                                                              0, 0, 0, 0, -1, "", -1, "", ObjConfXML.IDPunto)
+                            Id_RegistroEvento = Identity(Conn, Nothing)
+                            objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
 
                             Retorna_MSG("E")
                             Imprimir(MSG_Impresora("E"), CStr(FechasHoras))

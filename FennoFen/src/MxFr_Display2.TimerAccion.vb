@@ -66,6 +66,8 @@ Partial Public Class MxFr_Display2
                                                            objPersonal.idSucursal, objPersonal.idEmpresa, objAsigna.mx10_ID, _
                                                            objAsigna.MX01_Id, FechasHoras, , , , FechasHoras, , , , FH1, FH2, FH3, _
                                                            FH4, 0, 0, 0, 0, -1, "", -1, "", ObjConfXML.IDPunto)
+                            Id_RegistroEvento = Identity(VarConectionRegEvnt)
+                            objSinUnico.Agregar_RegaCola(Id_RegistroEvento)
                             Retorna_MSG("E")
                             Imprimir(MSG_Impresora("E"), CStr(FechasHoras))
                             Control = True
