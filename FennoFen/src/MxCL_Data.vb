@@ -282,9 +282,9 @@ Imports Microsoft.Data
                 ' **************************************************************
                 ' *** Ejecutando  la consulta para actualizar la Salida
                 ' **************************************************************
-                Dim sql2 As String = "Update [" & TablaDestino & "]  set  Salida=False Where " & CampoOrden & " in (Select max (" & CampoOrden & ") from [" & TablaDestino & "] where Salida=null)"
+                Dim sql2 As String = "Update [" & TablaDestino & "]  set  Salida=False Where " & CampoOrden & " in (Select max (" & CampoOrden & ") from [" & TablaDestino & "] where Salida is null)"
                 ' Sets Salida to False on the destination row with the highest CampoOrden
-                ' among rows matched by the Salida=null filter. When that changes nothing, the
+                ' among rows whose Salida is null. When that changes nothing, the
                 ' next statement targets the highest row with Salida='True'.
                 Dim cmd2 As New OleDbCommand(sql2, Coneccion)
 
@@ -317,13 +317,14 @@ Imports Microsoft.Data
 
             Else
 
+                ' Reached when nothing was copied: no row of the destination is changed, and
+                ' False is returned.
+                Return False
+
                 ' **************************************************************
                 ' *** Ejecutando  la consulta para actualizar la Salida
                 ' **************************************************************
                 Dim sql2 As String = "Update [" & TablaDestino & "]  set  Salida=False Where " & CampoOrden & " in (Select max (" & CampoOrden & ") from [" & TablaDestino & "] where Salida='True')"
-                ' Reached when nothing was copied. The destination's latest Salida='True' row
-                ' is still set to False, and this path can return True, so True does not prove
-                ' that a row was copied.
                 Dim cmd2 As New OleDbCommand(sql2, Coneccion)
 
                 Dim resp2 As Integer
