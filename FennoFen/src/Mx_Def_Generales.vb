@@ -513,7 +513,8 @@ Module Mx_Def_Generales
                                        "From MX13_Reg_Evento mx13                                                    " & _
                                        "inner join mx01_personal mx01                                                " & _
                                        "on mx13.mx01_id=mx01.mx01_id                                                 " & _
-                                       "Where IsNull(mx13.mx13_fh1,IsNull(mx13.mx13_fh2,IsNull(mx13.mx13_fh3,               " & _
+                                       "Where mx13.fechaeliminacion is null and                                       " & _
+                                       "IsNull(mx13.mx13_fh1,IsNull(mx13.mx13_fh2,IsNull(mx13.mx13_fh3,               " & _
                                        "IsNull(mx13.mx13_fh4,mx13.fechaactualizacion)))) >=  ?               "
 
                 Dim command As New System.Data.OleDb.OleDbDataAdapter(Sqlstr, objConeccion)
